@@ -15,12 +15,12 @@ Public Class MessageClass
 
     Public Function message(messageCode() As String,
                             messageTitle As String,
-                            ParamArray messageParam() As String()) As Long
+                            ParamArray messageParam As String()()) As Long
 
         Dim strScreenTitle As String = String.Empty
 
         ''#Get Message
-        Dim msg As Message
+        Dim msg As MessageUtils.Message
         Dim msgUtil As New MessageUtils
         ' Only the text before the first tab is used as the screen title. The limit of 2 keeps
         ' everything after that tab as one discarded piece, and a title without a tab is used

@@ -191,21 +191,21 @@ Public NotInheritable Class MessageParser
     ''' sw is ByRef As Object so the caller's variable receives the new Stopwatch; DebugLogPFE casts
     ''' it back, so both must be given the same variable.
     ''' </summary>
-    Private Shared Sub DebugLogPFS(ByRef sw As Object, className, funcName, msg As Object)
+    Private Shared Sub DebugLogPFS(ByRef sw As Object, className As Object, funcName As Object, msg As Object)
         sw = Stopwatch.StartNew
     End Sub
 
-    Private Shared Sub DebugLogPFE(ByRef sw As Object, className, funcName, msg As Object)
+    Private Shared Sub DebugLogPFE(ByRef sw As Object, className As Object, funcName As Object, msg As Object)
         CType(sw, Stopwatch).Stop()
     End Sub
 
-    Private Shared Sub DebugLogPFP(className, funcName, msg As Object)
+    Private Shared Sub DebugLogPFP(className As Object, funcName As Object, msg As Object)
     End Sub
 
     ''' <summary>
     ''' An existing Stopwatch restarts from zero; otherwise a new one is created.
     ''' </summary>
-    Private Shared Sub DebugLogPFG(ByRef sw As Object, className, funcName, msg As Object)
+    Private Shared Sub DebugLogPFG(ByRef sw As Object, className As Object, funcName As Object, msg As Object)
         If sw Is Nothing Then
             sw = Stopwatch.StartNew
         Else
@@ -216,7 +216,7 @@ Public NotInheritable Class MessageParser
         End If
     End Sub
 
-    Private Shared Sub DebugLogPFF(ByRef sw As Object, className, funcName, msg As Object)
+    Private Shared Sub DebugLogPFF(ByRef sw As Object, className As Object, funcName As Object, msg As Object)
         CType(sw, Stopwatch).Stop()
     End Sub
 #End Region

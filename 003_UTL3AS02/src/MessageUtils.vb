@@ -144,11 +144,11 @@ Public Class MessageUtils
 
             ' Only the first matching row is used. DBNull from padded short rows reads as an empty
             ' string, so a missing help file means no help button.
-            .messageId = dtSource(0)("MESSAGE_ID").ToString + String.Empty
-            .messageType = dtSource(0)("MESSAGE_TYPE").ToString + String.Empty
-            .messageText = dtSource(0)("MESSAGE_TEXT").ToString + String.Empty
-            .helpFile = dtSource(0)("HELP_FILE").ToString + String.Empty
-            .helpKeyword = dtSource(0)("HELP_KEYWORD").ToString + String.Empty
+            .messageId = dtSource.Rows(0)("MESSAGE_ID").ToString + String.Empty
+            .messageType = dtSource.Rows(0)("MESSAGE_TYPE").ToString + String.Empty
+            .messageText = dtSource.Rows(0)("MESSAGE_TEXT").ToString + String.Empty
+            .helpFile = dtSource.Rows(0)("HELP_FILE").ToString + String.Empty
+            .helpKeyword = dtSource.Rows(0)("HELP_KEYWORD").ToString + String.Empty
 
         End With
 

@@ -43,5 +43,15 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl), _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8631/primary/ProgramMaintenance.asmx")> _
+        Public ReadOnly Property UTL3AS01_localhost_ProgramMaintenance() As String
+            Get
+                Return CType(Me("UTL3AS01_localhost_ProgramMaintenance"), String)
+            End Get
+        End Property
     End Class
 End Namespace
