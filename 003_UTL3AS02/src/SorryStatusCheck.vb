@@ -310,7 +310,7 @@ Public Class SorryStatusCheck
         Catch ex As WebException
             ' A protocol error with status OK leaves ret as Successed and skips the error log
             ' below. Other HTTP statuses become Timeout and so are retried. A certificate failure
-            ' becomes Failed, which is also retried.
+            ' or no connection at all becomes Failed, which is also retried.
             If ex.Status = WebExceptionStatus.ProtocolError Then
                 Dim rsp As HttpWebResponse = DirectCast(ex.Response, HttpWebResponse)
                 Select Case rsp.StatusCode
@@ -327,7 +327,8 @@ Public Class SorryStatusCheck
             ElseIf ex.Status = WebExceptionStatus.Timeout Then
                 MyLoggerWrapper.LogError("Webサーバーへの要求確認時にタイムアウト")
                 ret = SRStat.Timeout
-
+            Else
+                ret = SRStat.Failed
             End If
 
             ' Logged for every WebException except the OK case.
