@@ -42,7 +42,7 @@ Partial Public Class InitialRegister
 
                 Case 3
                     '' 会社情報登録
-                    If IsRegisteredKakinJyouhou() Then
+                    If IsRegisteredKakinJyouhou Then
                         '' 登録済みの場合
                         tabInitialRegister.SelectedIndex = 1
                     Else
@@ -57,7 +57,7 @@ Partial Public Class InitialRegister
 
                 Case 4
                     '' 支払情報説明
-                    If IsRegisteredKakinJyouhou() Then
+                    If IsRegisteredKakinJyouhou Then
                         '' 登録済みの場合
                         tabInitialRegister.SelectedIndex = 1
                     Else
@@ -73,7 +73,7 @@ Partial Public Class InitialRegister
                 Case 5
                     '' カード情報登録
                     ''  ⇒ ご利用企業で課金情報登録完了済み、もしくはVIPの場合、戻れる装置がない
-                    If IsRegisteredKakinJyouhou() Then
+                    If IsRegisteredKakinJyouhou Then
                         '' 登録済みの場合
                         tabInitialRegister.SelectedIndex = 1
                     Else
@@ -95,7 +95,7 @@ Partial Public Class InitialRegister
                     ''  ⇒ システム管理者情報、端末管理情報ともに登録完了済みの場合、戻れる装置がない
                     If IsRegisteredKanrishaJyouhou Then
                         '' システム管理者情報・集約数設定登録済みの場合
-                        If IsRegisteredKakinJyouhou() Then
+                        If IsRegisteredKakinJyouhou Then
                             '' 登録済みの場合
                             tabInitialRegister.SelectedIndex = 1
                         Else
@@ -159,9 +159,9 @@ Partial Public Class InitialRegister
 
                 Case 1
                     '' 商品説明
-                    If IsRegisteredKakinJyouhou() Then
+                    If IsRegisteredKakinJyouhou Then
                         'STG_缶課金情報フラグが1：すでに登録済みの場合
-                        If IsRegisteredKanrishaJyouhou() Then
+                        If IsRegisteredKanrishaJyouhou Then
                             '' システム管理者情報・集約数設定登録済みの場合は、ご利用手続き準備完了へ
                             tabInitialRegister.SelectedIndex = 6
                         Else
@@ -177,9 +177,9 @@ Partial Public Class InitialRegister
                     '' 会社情報登録
                     If IsValidKaishaTouroku() Then
                         '' 入力チェックがすべて問題無い場合
-                        If IsRegisteredKakinJyouhou() Then
+                        If IsRegisteredKakinJyouhou Then
                             'STG_缶課金情報フラグが1：すでに登録済みの場合
-                            If IsRegisteredKanrishaJyouhou() Then
+                            If IsRegisteredKanrishaJyouhou Then
                                 '' システム管理者情報・集約数設定登録済みの場合は、ご利用手続き準備完了へ
                                 tabInitialRegister.SelectedIndex = 6
                             Else
@@ -200,12 +200,12 @@ Partial Public Class InitialRegister
                 Case 3
                     '' 支払情報説明
 
-                    If IsRegisteredKakinJyouhou() OrElse kStat = 4 OrElse CardKaishaId = "0" Then
+                    If IsRegisteredKakinJyouhou OrElse kStat = 4 OrElse CardKaishaId = "0" Then
                         '' 課金情報登録済みの場合
                         ' ご利用手続済みの場合、この画面は入力対象でなく表示対象外とする
                         ' VIP時、この画面は入力対象でなく表示対象外とする
                         '' システム管理者情報・集約数設定登録済みの場合
-                        If IsRegisteredKanrishaJyouhou() Then
+                        If IsRegisteredKanrishaJyouhou Then
                             '' 登録済みの場合は、ご利用手続き準備完了へ
                             tabInitialRegister.SelectedIndex = 6
                         Else
@@ -221,7 +221,7 @@ Partial Public Class InitialRegister
                     '' カード情報登録
                     If IsValidCardInfoTouroku() Then
                         '' カード情報入力チェックがすべて問題無い場合
-                        If IsRegisteredKanrishaJyouhou() Then
+                        If IsRegisteredKanrishaJyouhou Then
                             '' システム管理者情報・集約数設定登録済みの場合は、ご利用手続き準備完了へ
                             tabInitialRegister.SelectedIndex = 6
                         Else
@@ -269,7 +269,7 @@ Partial Public Class InitialRegister
             LogInfo("完了ボタン押下")
 
             ''各種情報未登録の場合
-            If Not (IsRegisteredKakinJyouhou() AndAlso IsRegisteredKanrishaJyouhou AndAlso IsRegisteredPcKanriJyouhou) Then
+            If Not (IsRegisteredKakinJyouhou AndAlso IsRegisteredKanrishaJyouhou AndAlso IsRegisteredPcKanriJyouhou) Then
 
                 ' The database save runs only while at least one of the three registrations is
                 ' missing, and it always comes before the licence file is written.
@@ -342,7 +342,7 @@ Partial Public Class InitialRegister
         Try
             LogDebug(System.Reflection.MethodBase.GetCurrentMethod.Name & "：開始")
 
-            If Not IsRegisteredLicenceFile() Then
+            If Not IsRegisteredLicenceFile Then
                 '' ライセンスファイルが登録済みでなくユーザーの確認が必要な場合
                 If IsNeedExitConfirmation Then
                     '' 商品説明以降を閉じる時

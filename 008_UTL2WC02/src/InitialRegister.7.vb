@@ -854,12 +854,12 @@ Partial Public Class InitialRegister
 
                     ' 件数チェック
                     For i As Integer = 0 To dataSet.Tables.Count - 1
-                        ' Table i belongs to BatObj.Item(i) in the order of the Add calls above,
+                        ' Table i belongs to BatObj(i) in the order of the Add calls above,
                         ' so that order decides which SQL ID an error names. Every table must hold
                         ' exactly one row, including those of the statements excused from the
                         ' update-count check. SqlIdInsCustomer is reused here only to carry the
                         ' current SQL ID into the message.
-                        SqlIdInsCustomer = BatObj.Item(i).SqlID
+                        SqlIdInsCustomer = BatObj(i).SqlID
                         rowCnt = dataSet.Tables(i).Rows.Count
 
                         ' 件数 <> 1 のチェック
@@ -872,7 +872,7 @@ Partial Public Class InitialRegister
 
                     ' 更新件数チェック
                     For i As Integer = 0 To dataSet.Tables.Count - 1
-                        SqlIdInsCustomer = BatObj.Item(i).SqlID
+                        SqlIdInsCustomer = BatObj(i).SqlID
                         ' The first column of each table's single row is read as that statement's
                         ' update count, with "0" when it is null; CLng throws on non-numeric text.
                         ' Each count must be exactly 1, except for UTL2WC020702A, UTL2WC020801,

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports UTL3AR01.DataAccessResultException
-Imports UTL3AR01.Logger
+Imports UTL2LO03.Logger
 
 ''' --------------------------------------------------
 ''' <summary>
