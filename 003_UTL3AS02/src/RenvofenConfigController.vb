@@ -224,7 +224,7 @@ Public NotInheritable Class RenvofenConfigController
                 ' remaining ones unchanged. Nothing reaches the file until Save.
                 If Not ExChangeKey(vKeyName, _ExChangeSuffix) Then
                     '切替エラーの場合は処理を中断、処理した中ではエラーです。
-                    Exit For
+                    Exit Try
                 End If
             Next
 
