@@ -1,0 +1,51 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports UTL2WC02
+Imports UTL3AS02
+Imports Xunit
+
+' Job 2 of UTL2WC02: what SuperForm gives every form built on it: the company site for later web
+' service calls, catalogue messages, and the function-key images of the user's colour pattern.
+Public Class BaseFormTests
+
+    <Fact>
+    Public Sub MessageTitleShowsTheCatalogueMessageAndReturnsTheButton()
+        Dim result As Long
+        Dim shown As DialogCloser.Shown
+        Using closer As New DialogCloser(DialogResult.OK)
+            result = SuperForm.messageTitle("UTL_E20021", "起動時通信", "端末管理ステータス")
+            shown = closer.Seen.Single()
+        End Using
+        Assert.Equal(CLng(DialogResult.OK), result)
+        Assert.Equal("起動時通信", shown.Title)
+        Assert.Equal("端末管理ステータスの取得に失敗しました。本処理を終了します。 (UTL_E20021)", shown.Text)
+    End Sub
+
+    <Fact>
+    Public Sub SetImagePicksTheImageOfTheColourPattern()
+        Dim btn As New ToolStripButton()
+        Try
+            DisplaySettings.color_pattern_code = DisplaySettings.COLOR.standard
+            SuperForm.SetImage(btn, SuperForm.IMG_F8)
+            Assert.Equal(Color.FromArgb(255, 255, 255), CType(btn.Image, Bitmap).GetPixel(0, 0))
+
+            DisplaySettings.color_pattern_code = DisplaySettings.COLOR.classic
+            SuperForm.SetImage(btn, SuperForm.IMG_ESC)
+            Assert.Equal(Color.FromArgb(212, 208, 200), CType(btn.Image, Bitmap).GetPixel(0, 0))
+
+            ' Keys without an image clear it; a name that is no key leaves it.
+            SuperForm.SetImage(btn, "PRINT")
+            Assert.NotNull(btn.Image)
+            SuperForm.SetImage(btn, SuperForm.IMG_F3)
+            Assert.Null(btn.Image)
+
+            ' A pattern other than the two has no images.
+            DisplaySettings.color_pattern_code = 7
+            SuperForm.SetImage(btn, SuperForm.IMG_F1)
+            Assert.Null(btn.Image)
+        Finally
+            DisplaySettings.color_pattern_code = DisplaySettings.COLOR.standard
+        End Try
+    End Sub
+
+End Class
