@@ -1,0 +1,2 @@
+<%-- Stand-in for the secondary data centre's life-check page (class in StubServer.dll, LifeCheck.vb). --%>
+<%@ WebHandler Class="StubServer.LifeCheck" %>
