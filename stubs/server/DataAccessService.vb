@@ -19,7 +19,7 @@ Public Class DataAccessService
     Private Const PROC_NONQUERY As Integer = 5
 
     ''' <summary>A connection with its open transaction.</summary>
-    Private Class Session
+    Private Class DbSession
         Implements IDisposable
         Friend ReadOnly Connection As SqliteConnection = Database.Open()
         Friend Transaction As SqliteTransaction = Connection.BeginTransaction()
@@ -40,7 +40,7 @@ Public Class DataAccessService
         End Sub
     End Class
 
-    Private Shared ReadOnly Sessions As New Dictionary(Of String, Session)
+    Private Shared ReadOnly Sessions As New Dictionary(Of String, DbSession)
 
     <WebMethod()>
     Public Function DoAccess(ByVal ProcType As Integer, ByVal SessionID As String, ByVal SqlID() As String,
@@ -48,12 +48,12 @@ Public Class DataAccessService
         Dim result As New DataSet("Result")
         Dim own As Boolean = String.IsNullOrEmpty(SessionID) AndAlso ProcType <> PROC_OPEN
         Dim replyId As String = SessionID
-        Dim session As Session = Nothing
+        Dim session As DbSession = Nothing
         Try
             If own Then
-                session = New Session()
+                session = New DbSession()
             ElseIf ProcType = PROC_OPEN Then
-                session = New Session()
+                session = New DbSession()
                 replyId = Guid.NewGuid().ToString()
                 SyncLock Sessions
                     Sessions(replyId) = session

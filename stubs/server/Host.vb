@@ -69,6 +69,7 @@ Module Host
                     Case Else : response.AddHeader(header(0), header(1))
                 End Select
             Next
+            Console.WriteLine(DateTime.Now.ToString("HH:mm:ss") & " " & request.HttpMethod & " /" & path & " " & reply.Status)
             response.ContentLength64 = reply.Body.Length
             response.OutputStream.Write(reply.Body, 0, reply.Body.Length)
         Catch ex As Exception
