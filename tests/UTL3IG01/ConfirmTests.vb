@@ -7,11 +7,17 @@ Imports Xunit
 
 ' Jobs 2 and 3 of UTL3IG01: F7 and F8 on the Confirm screen that Readme's F8 opens.
 Public Class ConfirmTests
+    Implements IDisposable
 
     Private ReadOnly product As String = ConfigReader.getConfigStr("Shouhinmei")
+    Private ReadOnly workLock As IDisposable = SupportToolData.LockWorkDir()
 
     Public Sub New()
         SupportToolData.Prepare()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        workLock.Dispose()
     End Sub
 
     Private Shared Function Work(ByVal name As String) As String
@@ -24,6 +30,7 @@ Public Class ConfirmTests
             screen.Show()
             Application.DoEvents()
             screen.chkProcs.Checked = True
+            screen.chkEventLog.Checked = True
             SupportToolData.Press(screen, Keys.F7)
 
             Assert.Contains("Win32_OperatingSystem", File.ReadAllText(Work("OS.txt")))
@@ -36,7 +43,8 @@ Public Class ConfirmTests
             Assert.Equal("<UTL />", File.ReadAllText(Work(product & "設定/UTL.xml")))
             Assert.Contains("[" & Process.GetCurrentProcess().Id & "]" & vbTab, File.ReadAllText(Work("現在実行中のプロセスリスト.txt")))
             Assert.False(File.Exists(Work("「アプリケーションの追加と削除」の一覧.txt")))
-            Assert.False(File.Exists(Work("イベントログ.txt")))
+            ' Mono keeps no event logs: the item is there, with nothing listed.
+            Assert.True(File.Exists(Work("イベントログ.txt")))
             ' The folder is opened through the shell; this machine has no file manager for it,
             ' so the code shows the error of Process.Start.
             Assert.Equal({"Cannot find the specified file"}, closer.Seen.Select(Function(s) s.Text))

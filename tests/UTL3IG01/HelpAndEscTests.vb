@@ -11,7 +11,7 @@ Public Class HelpAndEscTests
     <Fact>
     Public Sub F1ShowsHelpAndEscClosesOnReadmeAndConfirm()
         SupportToolData.Prepare()
-        Using keep As New KeepAppConfig(), closer As New DialogCloser(DialogResult.OK)
+        Using workLock As IDisposable = SupportToolData.LockWorkDir(), keep As New KeepAppConfig(), closer As New DialogCloser(DialogResult.OK)
             Dim readme As New Readme()
             readme.Show()
             Application.DoEvents()

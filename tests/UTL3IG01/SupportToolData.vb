@@ -31,6 +31,22 @@ Friend Module SupportToolData
         Environment.SetEnvironmentVariable("ALLUSERSPROFILE", AllUsers)
     End Sub
 
+    ''' <summary>
+    ''' The work folder and zip have fixed names in the temp folder (Utils.Pathes), so test runs side
+    ''' by side on one machine would share them: a test that uses them holds this lock file.
+    ''' </summary>
+    Friend Function LockWorkDir() As IDisposable
+        Dim lockFile As String = WorkDir & ".lock"
+        Do
+            If IO.File.Exists(lockFile) AndAlso IO.File.GetLastWriteTime(lockFile) < DateTime.Now.AddMinutes(-2) Then IO.File.Delete(lockFile)
+            Try
+                Return New FileStream(lockFile, FileMode.CreateNew, FileAccess.Write, FileShare.None, 1, FileOptions.DeleteOnClose)
+            Catch ex As IOException
+                Threading.Thread.Sleep(200)
+            End Try
+        Loop
+    End Function
+
     Private Sub Write(ByVal file As String, ByVal text As String)
         Directory.CreateDirectory(Path.GetDirectoryName(file))
         IO.File.WriteAllText(file, text)
