@@ -102,6 +102,9 @@ Partial Public Class InitialRegister
                             ' ご利用企業で会社情報登録が完了している場合
                             If kStat = 4 Then
                                 tabInitialRegister.SelectedIndex = 2
+                            ElseIf CardKaishaId = "0" Then
+                                '' 未登録かつVIPの場合
+                                tabInitialRegister.SelectedIndex = 3
                             Else
                                 '' 未登録の場合
                                 tabInitialRegister.SelectedIndex = 4
@@ -411,7 +414,6 @@ Partial Public Class InitialRegister
 
                     ' 端末個別ライセンスＩＤ登録のコントロール制御
                     DisplayPcLicenceIdTouroku()
-                    tbpPcLicenceIdTouroku.BringToFront()
 
                     LogInfo("端末個別ライセンスＩＤ登録画面へ遷移")
 
@@ -425,7 +427,6 @@ Partial Public Class InitialRegister
 
                     ' 商品説明のコントロール制御
                     DisplayShohinSetsumei()
-                    tbpShohinSetsumei.BringToFront()
 
                     LogInfo("商品説明画面へ遷移")
 
@@ -439,7 +440,6 @@ Partial Public Class InitialRegister
 
                     ' 課金情報登録 (会社情報) のコントロール制御
                     DisplayKaishaJyouhouTouroku()
-                    tbpKaishaTouroku.BringToFront()
 
                     LogInfo("課金情報登録 (会社情報) 画面へ遷移")
 
@@ -453,7 +453,6 @@ Partial Public Class InitialRegister
 
                     ' 課金情報登録 (支払情報説明) のコントロール制御
                     DisplayShiharaiSetsumei()
-                    tbpShiharaiJyouhouSetsumei.BringToFront()
 
                     LogInfo("課金情報登録 (支払情報：説明) 画面へ遷移")
 
@@ -468,7 +467,6 @@ Partial Public Class InitialRegister
                     SetButtonStatus(True, True)
 
                     ' 課金情報登録 (カード情報入力) のコントロール制御
-                    tbpCardJyouhouTouroku.BringToFront()
 
                     LogInfo("課金情報登録 (支払情報：カード情報入力) 画面へ遷移")
 
@@ -481,7 +479,6 @@ Partial Public Class InitialRegister
                     SetButtonStatus(True, True)
 
                     ' システム管理者情報登録のコントロール制御
-                    tbpSystemKanrishaTouroku.BringToFront()
 
                     LogInfo("システム管理者情報登録画面へ遷移")
 
@@ -494,7 +491,6 @@ Partial Public Class InitialRegister
                     SetButtonStatus(True, True)
 
                     DisplayRiyouTetsudukiShuuryouSetsumei()
-                    tbpRiyouTetsuzukiShuuryou.BringToFront()
                     LogInfo("ご利用手続き準備完了画面へ遷移")
 
                 ' Only a page outside 0 to 6 reaches this branch. Buttons are left as they were.
