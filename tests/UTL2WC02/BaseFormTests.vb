@@ -8,6 +8,39 @@ Imports Xunit
 ' service calls, catalogue messages, and the function-key images of the user's colour pattern.
 Public Class BaseFormTests
 
+    ''' <summary>A form of the program built on SuperForm, as InitialRegister is.</summary>
+    Private Class SiteForm
+        Inherits SuperForm
+
+        Public Function SiteOf(ByVal info As Hashtable, ByVal kokyakuCd As String) As String
+            setAnyKaishaSite(info, kokyakuCd)
+            Return _kaisha_siteAddress
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub CompanySiteIsLookedUpOnTheRootSiteAndServesLaterCalls()
+        Dim cd As String = "S" & Guid.NewGuid().ToString("N").Substring(0, 9)
+        Dim site As String = "http://127.0.0.1:8631/secondary"
+        StubServer.Insert("kokyaku", "kokyaku_cd", cd, "site_address", site)
+        ' The caller's own site does not answer; the lookup still goes to the root site.
+        Dim info As Hashtable = DataAccessTests.KanriInfo("http://127.0.0.1:9/none")
+
+        Using form As New SiteForm()
+            Assert.Equal(site, form.SiteOf(info, cd))
+            Assert.Equal("http://127.0.0.1:9/none", info("kaisha_siteaddress"))
+
+            info("kaisha_siteaddress") = site
+            Using accessor As New DataAccessor(info)
+                Assert.Equal(site, accessor.ExecuteQuery("UTL2BF010107", {"kokyaku_cd"}, {cd}).FirstRow("site_address"))
+            End Using
+
+            ' An unknown customer throws and leaves the site found before.
+            Assert.ThrowsAny(Of Exception)(Function() form.SiteOf(info, cd & "X"))
+            Assert.Equal(site, form.SiteOf(DataAccessTests.KanriInfo(""), cd))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub MessageTitleShowsTheCatalogueMessageAndReturnsTheButton()
         Dim result As Long
