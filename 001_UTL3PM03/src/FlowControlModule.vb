@@ -111,7 +111,7 @@ Module FlowControlModule
             Dim ci As New ChkLicenceId
             mds = New ModuleDownloadService
             ' A False result stops with AbortEnd before the update window opens.
-            If ci.b(mds, PcLicenceId) = False Then
+            If ci.CheckLicenceId(mds, PcLicenceId) = False Then
                 LogError("ハッシュIDの取得に失敗しました。")
                 EndTypeUTL3PM0301 = EndType.AbortEnd
                 Exit Try

@@ -1,4 +1,4 @@
-Imports UTL2LO02
+Imports UTL2LO03
 
 ''' <summary>
 ''' Startup driver. The process exit code is 0 for normal, -1 for error and 1 for system update. The
@@ -116,7 +116,7 @@ Module FlowControlModule
             'ライセンス判定
             Dim i_ChkLicenceId As New ChkLicenceId
             ' A failed licence check ends with -1 before any screen is shown.
-            If Not (i_ChkLicenceId.LicenceIdCheckStart(webService, LicenceID)) Then
+            If Not (i_ChkLicenceId.CheckLicenceId(New ModuleDownloadService, LicenceID)) Then
                 'プログラムメンテナンスで失敗した為、異常終了(Abort)終了コード"-1"を返す
                 System.Environment.ExitCode = RetCodeError
                 Exit Try

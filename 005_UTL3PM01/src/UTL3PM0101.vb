@@ -1,6 +1,6 @@
-Imports UTL2LO02
-Imports UTL2LO02.Logger
-Imports UTL2LO02.Logger.AppLog
+Imports UTL2LO03
+Imports UTL2LO03.Logger
+Imports UTL2LO03.Logger.AppLog
 
 ''' <summary>
 ''' Startup dialog that fetches the module list on a BackgroundWorker, sets EndTypeUTL3PM0101 to
@@ -146,7 +146,7 @@ Public Class UTL3PM0101
             'BackgroundWorkerのキャンセル通知チェック
             If Me.BackgroundWorker1.CancellationPending Then
                 e.Cancel = True '処理中止フラグON
-                Info(Me.GetType.Namespace, Environment.UserName, ".....メインスレッドからキャンセルが通知された為、モジュールのダウンロード及び展開を中止します。")
+                AppLog.Info(Me.GetType.Namespace, Environment.UserName, ".....メインスレッドからキャンセルが通知された為、モジュールのダウンロード及び展開を中止します。")
 
                 'ボタンクリックフラグ更新(解除)
                 SyncLock _LockButtonClick
@@ -214,7 +214,7 @@ Public Class UTL3PM0101
                 ProgressBar1.Value = 0
                 EndTypeUTL3PM0101 = EndTypeEnum.CancelEnd
                 'キャンセル終了
-                Info(Me.GetType.Namespace, Environment.UserName, "処理をキャンセルしました。")
+                AppLog.Info(Me.GetType.Namespace, Environment.UserName, "処理をキャンセルしました。")
                 MessageBox.Show("処理をキャンセルしました。", DialogTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                 'バックグラウンド処理完了していたとき
@@ -228,7 +228,7 @@ Public Class UTL3PM0101
             Else
                 '正常終了
                 EndTypeUTL3PM0101 = EndTypeEnum.SuccessEnd
-                Info(Me.GetType.Namespace, Environment.UserName, "処理が正常終了しました。")
+                AppLog.Info(Me.GetType.Namespace, Environment.UserName, "処理が正常終了しました。")
             End If
 
         End SyncLock
@@ -262,7 +262,7 @@ Public Class UTL3PM0101
     '* 戻り値     : 
     '************************************************************************************************
     Private Sub tsbESC_Click(sender As Object, e As EventArgs) Handles tsbESC.Click
-        Info(Me.GetType.Namespace, Environment.UserName, "キャンセルボタンがクリックされました。")
+        AppLog.Info(Me.GetType.Namespace, Environment.UserName, "キャンセルボタンがクリックされました。")
         
         'ダブル操作クリック抑止
         SyncLock _LockButtonClick

@@ -1,4 +1,4 @@
-Imports UTL2LO02
+Imports UTL2LO03
 
 Public Class UTL3PM0102
 
