@@ -1650,13 +1650,11 @@ Public Class ApplicationRecoverer
                 Case 0
                     _NowScreenId = SID_RecoverySetsumei
                     Me.Text = TITLE_RecoverySetsumei
-                    tbpRecoverySetsumei.BringToFront()
                     SetButtonStatus(TabAR.RecoverySetsumei)
                     DisplayRecoverySetsumei()
                 Case 1
                     _NowScreenId = SID_RecoveryComplete
                     Me.Text = TITLE_RecoveryComplete
-                    tbpRecoveryComplete.BringToFront()
                     SetButtonStatus(TabAR.RecoveryComplete)
                     ' Entering page 1 also sets the exit code and marks the run complete, through
                     ' DisplayRecoveryResult.
@@ -1664,20 +1662,17 @@ Public Class ApplicationRecoverer
                 Case 2
                     _NowScreenId = SID_UninstallFailed
                     Me.Text = TITLE_UninstallFailed
-                    tbpUninstallFailed.BringToFront()
                     SetButtonStatus(TabAR.UninstallFailed)
                     DisplayUninstallfailureList(_DeleteFailureList)
                 Case 3
                     _NowScreenId = SID_ResetPcLicenceIdFailed
                     Me.Text = TITLE_ResetPcLicenceIdFailed
-                    tbpResetPcLicenceIdFailed.BringToFront()
                     SetButtonStatus(TabAR.ResetPcLicenceIdFailed)
                     DisplayResetPcLicenceIdSetsumei()
                 ' Index 4 is the dummy page used by RecoveryApplication.
                 Case Else
                     _NowScreenId = SID_Dummy
                     Me.Text = TITLE_Dummy
-                    tbpResetPcLicenceIdFailed.BringToFront()
                     SetButtonStatus(TabAR.Dummy)
                     LogInfo("ダミー画面へ遷移")
             End Select

@@ -47,6 +47,7 @@ Public Class RecoveryTests
             Assert.True(File.Exists(kept))
             Assert.True(File.Exists(other))
             Assert.Equal("修復インストール > 完了", form.Text)
+            Assert.True(form.lbxRecoveryFailureList.Visible)
             Assert.Equal({data.Install & "\" & Path.GetFileName(data.AppDir) & "\AR01locked.dll"}, Items(form.lbxRecoveryFailureList))
             Assert.Equal(1, Environment.ExitCode)
         End Using
@@ -100,6 +101,7 @@ Public Class RecoveryTests
             Assert.False(File.Exists(dll) OrElse File.Exists(help) OrElse Directory.Exists(folders(0)) OrElse Directory.Exists(folders(1)))
             Assert.Equal(2, form.tabApplicationRecoverer.SelectedIndex)
             Assert.Equal("アンインストール > ファイル削除", form.Text)
+            Assert.True(form.lbxUninstallFailureList.Visible)
             Assert.Equal({data.Install & "\" & Path.GetFileName(data.AppDir) & "\AR01locked.dll"}, Items(form.lbxUninstallFailureList))
             Assert.Equal("0", PcRow("PC-AR01-0001")("pc_kanri_status"))
 
@@ -134,6 +136,7 @@ Public Class RecoveryTests
             Assert.Equal("アンインストール > 端末個別ライセンスＩＤリセット", form.Text)
             Assert.Equal(File.ReadAllText(Path.Combine(Path.GetDirectoryName(GetType(ApplicationRecoverer).Assembly.Location), "..", "resources", "UTL3AR01_PcLicenceIdResetFailureExplanation.txt")),
                          form.txtResetPcLicenceIdFailed.Text)
+            Assert.True(form.txtResetPcLicenceIdFailed.Visible)
             Assert.False(form.tsbEsc.Enabled)
 
             form.tsbF8.PerformClick() ' 続行
