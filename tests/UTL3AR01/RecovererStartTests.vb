@@ -150,6 +150,7 @@ Public Class RecovererStartTests
         Assert.Contains("端末個別ライセンスＩＤ取得エラー：取得件数エラー", text)
         Assert.Contains("【終了ステータスコード：CantGetPcLicenceId】", text)
         Assert.DoesNotContain("アンインストール処理：開始", text)
+        Assert.DoesNotContain("スプラッシュ画面表示時エラー", text)
     End Sub
 
     <Fact>
