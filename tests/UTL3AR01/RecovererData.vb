@@ -22,10 +22,13 @@ Friend Class RecovererData
                                             ConfigReader.getConfigStr("AllVersionFileDir") & ConfigReader.getConfigStr("AllVersionFile")
     Private ReadOnly savedVersion As String = If(File.Exists(VersionFile), File.ReadAllText(VersionFile), Nothing)
     Private ReadOnly savedHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+    ''' <summary>The all-users data folder (CmnAppDataDir) that uninstall deletes, kept aside meanwhile.</summary>
+    Private ReadOnly common As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/RENVOFEN"
     Private ReadOnly locked As New List(Of String)
 
     Friend Sub New()
         Directory.CreateDirectory(AppDir)
+        If Directory.Exists(common) Then Directory.Move(common, common & ".AR01")
         Directory.CreateDirectory(Path.GetDirectoryName(VersionFile))
         File.WriteAllText(VersionFile, "<?xml version=""1.0"" encoding=""utf-8""?>" & vbCrLf &
                           "<configuration><appSettings><add key=""app_install_dir"" value=""" & Install & """ />" &
@@ -95,6 +98,10 @@ Friend Class RecovererData
         For Each file As String In locked
             Process.Start("chattr", "-i """ & file & """").WaitForExit()
         Next
+        If Directory.Exists(common & ".AR01") Then
+            If Directory.Exists(common) Then Directory.Delete(common, True)
+            Directory.Move(common & ".AR01", common)
+        End If
         If savedVersion Is Nothing Then File.Delete(VersionFile) Else File.WriteAllText(VersionFile, savedVersion)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", savedHome)
         StubServer.Execute("DELETE FROM module WHERE file_id LIKE 'AR01%'")
