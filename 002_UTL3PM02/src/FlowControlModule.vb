@@ -1,4 +1,4 @@
-Imports UTL2LO02
+Imports UTL2LO03
 Imports System.Windows.Forms
 ''' <summary>
 ''' Startupモジュール
@@ -120,7 +120,7 @@ Module FlowControlModule
             Dim mlService As New ModuleDownloadService
 
             'ライセンスチェック本体に値を入れて呼び出す
-            If licbj.Exe(mlService, LicenseId) = False Then
+            If licbj.CheckLicenceId(mlService, LicenseId) = False Then
                 EndTypeUTL3PM0201 = EndTypeEnum.AbortEnd
                 Exit Try
             End If

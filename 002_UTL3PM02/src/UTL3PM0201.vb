@@ -1,4 +1,4 @@
-Imports UTL2LO02.Logger
+Imports UTL2LO03.Logger
 Imports System.Xml
 Imports System.IO
 Imports Ionic.Zip
@@ -281,7 +281,7 @@ Public Class UTL3PM0201
             AllVersionFilePath &= My.Settings.AllVersionFile
 
             '最新システムバージョン値　取得
-            _version = WebService.GetTotaoVersion()
+            _version = WebService.GetTotalVersion()
 
             If _version.Length = 0 Then
                 '	最新システムバージョン値　取得失敗：メソッドはExceptionを発出する為、ここへはまず来ないがプログラム基本構造上あり得るケースとして記載

@@ -23,9 +23,7 @@ Public NotInheritable Class StubServer
     ''' </summary>
     Public Shared ReadOnly Property DataDir As String
         Get
-            ' Read from the file: under Mono, ConfigurationManager.AppSettings comes back empty once a My.Settings was loaded.
-            Dim port As String = ConfigurationManager.OpenExeConfiguration(GetType(StubServer).Assembly.Location).AppSettings.Settings("StubServerPort").Value
-            Dim pointer As String = Path.Combine(Path.GetTempPath(), "stubserver-" & port & ".dir")
+            Dim pointer As String = Path.Combine(Path.GetTempPath(), "stubserver-" & ConfigurationManager.AppSettings("StubServerPort") & ".dir")
             If File.Exists(pointer) AndAlso Directory.Exists(File.ReadAllText(pointer).Trim()) Then Return File.ReadAllText(pointer).Trim()
             Return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(StubServer).Assembly.Location), "..", "server"))
         End Get

@@ -85,3 +85,19 @@ End Namespace
 
 Namespace My.Configuration
 End Namespace
+
+Namespace My
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>  _
+    Friend Module MySettingsProperty
+
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
+        Friend ReadOnly Property Settings() As Global.UTL3PM02.My.MySettings
+            Get
+                Return Global.UTL3PM02.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace
