@@ -434,9 +434,9 @@ Public Class ApplicationStarter
             ' 初期登録実行 ～ 取得した『端末個別ライセンスＩＤ』保持
             If Not ExecuteInitialRegister(pcLicenceId) Then
                 ' Status 0 from the registration module lands here: registration is complete and
-                ' the launcher ends without the later steps.
+                ' the launcher ends without the later steps. So do failure and abort, with the exit
+                ' code ExecuteInitialRegister set.
                 LogInfo("初期登録完了：後続処理実行せず終了")
-                Environment.ExitCode = 0
                 Exit Try
             ElseIf Not String.IsNullOrEmpty(pcLicenceId) Then
                 LogInfo("初期登録完了：後続処理実行")
