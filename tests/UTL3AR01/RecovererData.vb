@@ -1,4 +1,3 @@
-Imports System.Configuration
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
@@ -36,22 +35,7 @@ Friend Class RecovererData
         ' Mono's ApplicationData: the per-user data folder and the log.
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Root, "home"))
         StubServer.Execute("DELETE FROM module WHERE file_id LIKE 'AR01%'")
-        KeepSettingsAfterSoap()
         Environment.ExitCode = Int32.MinValue
-    End Sub
-
-    ''' <summary>
-    ''' Mono's System.Web.Services, at the first SOAP call of a process, puts the web configuration
-    ''' system in place of the application's, after which ConfigurationManager.AppSettings of this
-    ''' test process reads nothing (the exe reads its own still). This lets that one change happen
-    ''' and puts an application one back, so the code reads its settings after its SOAP calls here
-    ''' as it does in the exe.
-    ''' </summary>
-    Private Shared Sub KeepSettingsAfterSoap()
-        Dim configSystem As FieldInfo = GetType(ConfigurationManager).GetField("configSystem", BindingFlags.Static Or BindingFlags.NonPublic)
-        Dim own As Object = Activator.CreateInstance(GetType(ConfigurationManager).Assembly.GetType("System.Configuration.ClientConfigurationSystem"), True)
-        DBFuncs.GetDataBaseSystemDate(New Hashtable From {{"active_appId", "UTL3AR01"}, {"user_kanriUserId", "未ログイン"}})
-        configSystem.SetValue(Nothing, own)
     End Sub
 
     ''' <summary>A module installed at its target_file (".\x", ".\ja\x", "..\help\x" or a full path).</summary>
