@@ -1,6 +1,6 @@
 #!/bin/bash
 # Starts the stand-in web server (see Host.vb) in the background on 127.0.0.1 at the port of
-# app.config's "Port": builds it into out/server/www/bin when needed, lays out the site, makes the
+# app.config's "Port": builds it into out/server/www/bin, lays out the site, makes the
 # database out/server/stub.db from schema.sql when it is missing or older than the schema, writes
 # out/server/server.pid and waits until it answers. Does nothing when a server already answers.
 cd "$(dirname "$0")/../.."
@@ -11,14 +11,11 @@ answers() {
 }
 answers && exit 0
 out=out/server
-exe=$out/www/bin/StubServer.exe
-if [ ! -f $exe ] || [ -n "$(find stubs/server -type f -newer $exe -not -path '*/obj/*' -not -name '*.sh')" ]; then
-  dotnet build stubs/server/StubServer.vbproj -nologo -v q -clp:ErrorsOnly || exit 1
-fi
+dotnet build stubs/server/StubServer.vbproj -nologo -v q -clp:ErrorsOnly || exit 1
 mkdir -p $out/www
 cp -r stubs/server/site/. $out/www/
 if [ -f $out/stub.db ] && [ stubs/server/schema.sql -nt $out/stub.db ]; then rm -f $out/stub.db; fi
-setsid mono $exe >$out/server.log 2>&1 </dev/null &
+setsid mono $out/www/bin/StubServer.exe >$out/server.log 2>&1 </dev/null &
 echo $! >$out/server.pid
 for _ in $(seq 1 120); do
   answers && exit 0

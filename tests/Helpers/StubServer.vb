@@ -78,11 +78,11 @@ Public NotInheritable Class StubServer
     ''' table "module" (FindRecentModuleList) or "pgm_module" (FindRecentPgmModuleList).
     ''' </summary>
     Public Shared Sub PutModule(ByVal table As String, ByVal fileId As String, ByVal zip As Byte(), ByVal localPath As String,
-                                ByVal fileVersion As String, Optional ByVal targetFile As String = Nothing)
+                                ByVal fileVersion As String)
         Directory.CreateDirectory(Path.Combine(DataDir, "modules"))
         File.WriteAllBytes(Path.Combine(DataDir, "modules", fileId & ".zip"), zip)
         Insert(table, "file_id", fileId, "get_file_name", fileId, "file_version", fileVersion, "file_size", zip.Length,
-               "local_path", localPath, "last_update_daytime", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"), "target_file", targetFile)
+               "local_path", localPath, "last_update_daytime", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"))
     End Sub
 
 End Class
