@@ -2,8 +2,8 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' Test helper: starts a built program of out/bin under mono (the test's DISPLAY; the environment of
-''' UseStartEnvironment) as a user would from its start, and answers each message box it shows by
+''' Test helper: starts a built program of out/bin under mono (the test's DISPLAY and environment;
+''' MONO_IOMAP and MONO_PATH as Start sets them) as a user would from its start, and answers each message box it shows by
 ''' clicking the box's OK button (found with xwininfo, clicked with xdotool). Records their titles.
 ''' <code>
 ''' Dim run As New ProgramRun("UTL3PM03.exe", "LIC list.txt")
@@ -19,10 +19,12 @@ Public Class ProgramRun
 
     Public Shared ReadOnly BinDir As String = Path.GetDirectoryName(GetType(ProgramRun).Assembly.Location)
 
-    Public Sub New(ByVal exe As String, ByVal args As String, Optional ByVal timeoutSeconds As Integer = 120)
-        UseStartEnvironment()
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(BinDir, exe) & """ " & args) With {.UseShellExecute = False}
-        Using p As Process = Process.Start(psi)
+    ''' <param name="exe">A program of out/bin, or the full path of one in a copy of it.</param>
+    ''' <param name="meanwhile">What a user does while it runs: called at each look at the screen.</param>
+    ''' <param name="runtime">The runtime that runs it: mono, or a copy of it under another name.</param>
+    Public Sub New(ByVal exe As String, ByVal args As String, Optional ByVal timeoutSeconds As Integer = 120,
+                   Optional ByVal meanwhile As Action = Nothing, Optional ByVal runtime As String = "mono")
+        Using p As Process = Start(exe, args, runtime)
             Dim clicked As New Dictionary(Of String, DateTime)
             Dim until As DateTime = DateTime.Now.AddSeconds(timeoutSeconds)
             While Not p.WaitForExit(300)
@@ -35,10 +37,20 @@ Public Class ProgramRun
                         Tool("xdotool", "mousemove --window " & box.Key & " 10 10 click 1")
                     End If
                 Next
+                If meanwhile IsNot Nothing Then meanwhile()
             End While
             ExitCode = p.ExitCode
         End Using
     End Sub
+
+    ''' <summary>Starts the program as the start commands do: MONO_IOMAP=all, MONO_PATH its folder.</summary>
+    Public Shared Function Start(ByVal exe As String, ByVal args As String, Optional ByVal runtime As String = "mono") As Process
+        Dim file As String = Path.Combine(BinDir, exe)
+        Dim psi As New ProcessStartInfo(runtime, """" & file & """ " & args) With {.UseShellExecute = False}
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        psi.EnvironmentVariables("MONO_PATH") = Path.GetDirectoryName(file)
+        Return Process.Start(psi)
+    End Function
 
     ''' <summary>
     ''' Sets, for this process and the programs started from it, what the start commands set:

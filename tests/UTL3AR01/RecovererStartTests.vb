@@ -11,14 +11,12 @@ Imports Xunit
 Public Class RecovererStartTests
     Implements IDisposable
 
-    Private Shared ReadOnly BinDir As String = Path.GetDirectoryName(GetType(RecovererStartTests).Assembly.Location)
     Private ReadOnly home As String = Path.Combine(Path.GetTempPath(), "UTL3AR01_start_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly log As String = Path.Combine(home, "UTL", "log", "UTL3AR01.log")
     Private ReadOnly licence As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) &
                                          ConfigReader.getConfigStr("LicenceDir") & ConfigReader.getConfigStr("LicenceFile")
     Private ReadOnly savedLicence As String = If(File.Exists(licence), File.ReadAllText(licence), Nothing)
     Private ReadOnly savedHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
-    Private ReadOnly savedPath As String = Environment.GetEnvironmentVariable("MONO_PATH")
 
     Public Sub New()
         Directory.CreateDirectory(Path.GetDirectoryName(licence))
@@ -33,7 +31,6 @@ Public Class RecovererStartTests
         If savedLicence Is Nothing Then File.Delete(licence) Else File.WriteAllText(licence, savedLicence)
         StubServer.SetLifeCheck("primary", "open")
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", savedHome)
-        Environment.SetEnvironmentVariable("MONO_PATH", savedPath)
         If Directory.Exists(home) Then Directory.Delete(home, True)
     End Sub
 
@@ -67,57 +64,25 @@ Public Class RecovererStartTests
         Process.Start("xdotool", String.Format("mousemove --window {0} {1} {2} click 1", window(0), CInt(window(1)) - right, CInt(window(2)) - bottom)).WaitForExit()
     End Sub
 
-    ''' <summary>
-    ''' Runs the exe as its start command does (MONO_IOMAP=all, MONO_PATH its folder), under mono or
-    ''' another copy of the runtime, and returns its exit code.
-    ''' </summary>
-    Private Shared Function Run(ByVal exe As String, ByVal args As String, Optional ByVal runtime As String = "mono") As Integer
-        Using p As Process = Start(exe, args, runtime)
-            If Not p.WaitForExit(120000) Then p.Kill() : Throw New TimeoutException(exe & " " & args)
-            Return p.ExitCode
-        End Using
-    End Function
-
-    Private Shared Function Start(ByVal exe As String, ByVal args As String, Optional ByVal runtime As String = "mono") As Process
-        Dim psi As New ProcessStartInfo(runtime, """" & exe & """ " & args) With {.UseShellExecute = False}
-        psi.EnvironmentVariables("MONO_IOMAP") = "all"
-        psi.EnvironmentVariables("MONO_PATH") = Path.GetDirectoryName(exe)
-        Return Process.Start(psi)
-    End Function
-
-    ''' <summary>A user at the screen: runs the steps on a thread of its own while the program runs.</summary>
-    Private Shared Function Meanwhile(ByVal steps As Action) As Thread
-        Dim t As New Thread(Sub() steps()) With {.IsBackground = True}
-        t.Start()
-        Return t
-    End Function
-
-    ''' <summary>Clicks the OK of the box with this title once it shows; tells whether it showed.</summary>
-    Private Shared Function AnswerBox(ByVal title As String) As Boolean
-        If Not WaitFor(Function() FindWindow(title) IsNot Nothing AndAlso FindWindow("OK") IsNot Nothing) Then Return False
-        ClickFromCorner(FindWindow("OK"), 10, 10)
-        Return True
-    End Function
-
     <Fact>
     Public Sub RepairShowsItsExplanationStopsAtTheRefusedLicenceAndEscYesEndsWith3()
-        Dim refused As Boolean = False
-        Dim user As Thread = Meanwhile(Sub()
-                                          If Not WaitFor(Function() FindWindow("修復インストール > 説明") IsNot Nothing) Then Return
-                                          Dim screen As String() = FindWindow("修復インストール > 説明")
-                                          Thread.Sleep(500)
-                                          ClickFromCorner(screen, 71, 15) ' 次へ (F8)
-                                          refused = AnswerBox("修復インストール")
-                                          If Not WaitFor(Function() LogText().Contains("F8ボタン押下：終了")) Then Return
-                                          ClickFromCorner(screen, 19, 15) ' 終了 (Esc)
-                                          If Not WaitFor(Function() FindWindow("Yes") IsNot Nothing) Then Return
-                                          ClickFromCorner(FindWindow("Yes"), 10, 10)
-                                      End Sub)
+        Dim user As New Thread(Sub()
+                                  If Not WaitFor(Function() FindWindow("修復インストール > 説明") IsNot Nothing) Then Return
+                                  Dim screen As String() = FindWindow("修復インストール > 説明")
+                                  Thread.Sleep(500)
+                                  ClickFromCorner(screen, 71, 15) ' 次へ (F8)
+                                  If Not WaitFor(Function() LogText().Contains("F8ボタン押下：終了")) Then Return
+                                  ClickFromCorner(screen, 19, 15) ' 終了 (Esc)
+                                  If Not WaitFor(Function() FindWindow("Yes") IsNot Nothing) Then Return
+                                  ClickFromCorner(FindWindow("Yes"), 10, 10)
+                              End Sub) With {.IsBackground = True}
+        user.Start()
 
-        Assert.Equal(3, Run(Path.Combine(BinDir, "UTL3AR01.exe"), "/startmenu"))
+        Dim run As New ProgramRun("UTL3AR01.exe", "/startmenu")
         user.Join(10000)
 
-        Assert.True(refused)
+        Assert.Equal(3, run.ExitCode)
+        Assert.Equal({"修復インストール"}, run.Boxes)
         Dim text As String = LogText()
         Assert.Contains("修復インストール説明文言取得：成功", text)
         Assert.Contains("Sorry チェック：成功", text)
@@ -131,7 +96,7 @@ Public Class RecovererStartTests
         ' A copy of out/bin, whose renvofen.config the switch program rewrites; last time: primary.
         Dim bin As String = Path.Combine(home, "bin")
         Directory.CreateDirectory(bin)
-        For Each f As String In Directory.GetFiles(BinDir)
+        For Each f As String In Directory.GetFiles(ProgramRun.BinDir)
             File.Copy(f, Path.Combine(bin, Path.GetFileName(f)))
         Next
         Dim config As New XmlDocument
@@ -141,7 +106,7 @@ Public Class RecovererStartTests
         StubServer.SetLifeCheck("primary", "closed")
 
         ' Uninstall always reports 0; the code's own status is logged.
-        Assert.Equal(0, Run(Path.Combine(bin, "UTL3AR01.exe"), "/uninstall"))
+        Assert.Equal(0, New ProgramRun(Path.Combine(bin, "UTL3AR01.exe"), "/uninstall").ExitCode)
 
         config.Load(Path.Combine(bin, "renvofen.config"))
         Assert.Equal(ConfigReader.getConfigStr("defaultDomainSecondary"), DirectCast(config.SelectSingleNode("//add[@key='defaultDomain']"), XmlElement).GetAttribute("value"))
@@ -155,9 +120,8 @@ Public Class RecovererStartTests
 
     <Fact>
     Public Sub NoOrUnknownArgumentEndsWith5AndASecondCopyWith4()
-        Dim exe As String = Path.Combine(BinDir, "UTL3AR01.exe")
-        Assert.Equal(5, Run(exe, ""))
-        Assert.Equal(5, Run(exe, "/repair"))
+        Assert.Equal(5, New ProgramRun("UTL3AR01.exe", "").ExitCode)
+        Assert.Equal(5, New ProgramRun("UTL3AR01.exe", "/repair").ExitCode)
 
         ' Mono lists a program by the name of its runtime: a copy of the runtime named after the
         ' program lists both copies as "UTL3AR01", as Windows does.
@@ -165,14 +129,12 @@ Public Class RecovererStartTests
         Directory.CreateDirectory(home)
         File.Copy("/usr/bin/mono-sgen", runtime)
         Process.Start("chmod", "+x """ & runtime & """").WaitForExit()
-        Using first As Process = Start(exe, "/startmenu", runtime)
+        Using first As Process = ProgramRun.Start("UTL3AR01.exe", "/startmenu", runtime)
             Try
                 Assert.True(WaitFor(Function() FindWindow("修復インストール > 説明") IsNot Nothing))
-                Dim refused As Boolean = False
-                Dim user As Thread = Meanwhile(Sub() refused = AnswerBox("修復インストール"))
-                Assert.Equal(4, Run(exe, "-StartMenu", runtime))
-                user.Join(10000)
-                Assert.True(refused)
+                Dim second As New ProgramRun("UTL3AR01.exe", "-StartMenu", runtime:=runtime)
+                Assert.Equal(4, second.ExitCode)
+                Assert.Equal({"修復インストール"}, second.Boxes)
             Finally
                 first.Kill()
                 first.WaitForExit()

@@ -8,18 +8,20 @@ Imports Xunit
 Public Class StartTests
     Implements IDisposable
 
-    Private ReadOnly bin As String = Path.GetDirectoryName(GetType(StartTests).Assembly.Location)
     ''' <summary>Mono's ApplicationData for the exe, where its log goes.</summary>
     Private ReadOnly home As String = Path.Combine(Path.GetTempPath(), "UTL3IG01_start_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly log As String = Path.Combine(home, "UTL", "log", "common.log")
+    Private ReadOnly savedHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
 
     Public Sub New()
         SupportToolData.Prepare()
         StubServer.Insert("kokyaku", "kokyaku_id", 9101, "kokyaku_cd", "IG01K")
         StubServer.Insert("pc_kanri", "pc_kobetsu_licence_id", "PC-IG01-0001", "hash_id", SupportToolData.LicenceText, "kokyaku_cd", "IG01K")
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", home)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", savedHome)
         StubServer.SetLifeCheck("primary", "open")
         StubServer.SetLifeCheck("secondary", "open")
         If Directory.Exists(home) Then Directory.Delete(home, True)
@@ -32,37 +34,17 @@ Public Class StartTests
         End Using
     End Function
 
-    ''' <summary>
-    ''' Runs UTL3IG01.exe of <paramref name="folder"/> as the README's start command does; once its
-    ''' log holds <paramref name="shown"/>, presses <paramref name="key"/> until it ends. Returns the log.
-    ''' </summary>
-    Private Function Run(ByVal folder As String, ByVal shown As String, ByVal key As String) As String
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(folder, "UTL3IG01.exe") & """") With {.UseShellExecute = False}
-        psi.EnvironmentVariables("MONO_IOMAP") = "all"
-        psi.EnvironmentVariables("MONO_PATH") = folder
-        psi.EnvironmentVariables("APPDATA") = SupportToolData.AppData
-        psi.EnvironmentVariables("ALLUSERSPROFILE") = SupportToolData.AllUsers
-        psi.EnvironmentVariables("XDG_CONFIG_HOME") = home
-        Using p As Process = Process.Start(psi)
-            Dim until As DateTime = DateTime.Now.AddSeconds(90)
-            While Not p.WaitForExit(1000)
-                If DateTime.Now > until Then p.Kill() : Throw New TimeoutException("UTL3IG01.exe")
-                If LogText().Contains(shown) Then Process.Start("xdotool", "key " & key).WaitForExit()
-            End While
-        End Using
-        Return LogText()
-    End Function
-
     <Fact>
     Public Sub MaintenanceAtBothCentresShowsTheCodesMessageAndNoScreen()
         StubServer.SetLifeCheck("primary", "sorry")
         StubServer.SetLifeCheck("secondary", "closed")
 
-        ' The box shows the message that the code logs just before it.
-        Dim message As String = "ただ今システムメンテナンス中のため、WEBサーバーに接続できません。"
-        Dim text As String = Run(bin, message, "Return")
+        Dim run As New ProgramRun("UTL3IG01.exe", "")
 
-        Assert.Contains(message, text)
+        ' The box shows the message that the code logs just before it.
+        Dim text As String = LogText()
+        Assert.Single(run.Boxes)
+        Assert.Contains("ただ今システムメンテナンス中のため、WEBサーバーに接続できません。", text)
         Assert.DoesNotContain("サポートツールの起動を開始します。", text)
         Assert.DoesNotContain("顧客ID及び端末個別ライセンスIDの取得開始", text)
     End Sub
@@ -71,6 +53,7 @@ Public Class StartTests
     Public Sub ClosedLastCentreSwitchesToTheOtherThenReadmeOpensUntilEsc()
         ' A copy of out/bin, whose renvofen.config the switch program rewrites.
         Dim copy As String = Path.Combine(home, "bin")
+        Dim bin As String = ProgramRun.BinDir
         For Each f As String In Directory.GetFiles(bin, "*", SearchOption.AllDirectories)
             If f.Contains(Path.DirectorySeparatorChar & "xunit" & Path.DirectorySeparatorChar) Then Continue For
             Directory.CreateDirectory(Path.GetDirectoryName(copy & f.Substring(bin.Length)))
@@ -79,8 +62,12 @@ Public Class StartTests
         StubServer.SetLifeCheck("primary", "closed")
         StubServer.SetLifeCheck("secondary", "open")
 
-        Dim text As String = Run(copy, "顧客ID及び端末個別ライセンスIDの取得に成功しました。", "Escape")
+        Dim run As New ProgramRun(Path.Combine(copy, "UTL3IG01.exe"), "", meanwhile:=
+            Sub()
+                If LogText().Contains("顧客ID及び端末個別ライセンスIDの取得に成功しました。") Then Process.Start("xdotool", "key Escape").WaitForExit()
+            End Sub)
 
+        Dim text As String = LogText()
         Dim config As New XmlDocument
         config.Load(Path.Combine(copy, "renvofen.config"))
         Assert.Equal("http://127.0.0.1:8631/secondary", DirectCast(config.SelectSingleNode("//add[@key='defaultDomain']"), XmlElement).GetAttribute("value"))
