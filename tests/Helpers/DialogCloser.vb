@@ -6,14 +6,14 @@ Imports System.Windows.Forms
 ''' Test helper: answers every modal window (a MessageBox or a program's own dialog) that the code
 ''' under test opens while it is alive, from a background thread, and records what each showed.
 ''' <code>
-''' Using closer As New DialogCloser(DialogResult.No)   ' or New DialogCloser(Keys.Enter / Keys.Escape)
+''' Using closer As New DialogCloser(DialogResult.No)   ' or New DialogCloser(Keys.Enter)
 '''     result = code that shows a box
 ''' End Using
 ''' Assert.Equal("text", closer.Seen(0).Text)
 ''' </code>
 ''' A DialogResult presses the button that gives it (by its DialogResult, else by its caption, as
 ''' Mono's MessageBox buttons carry only "Yes", "No", "OK", ...); Keys.Enter presses the focused
-''' (else the accept) button, Keys.Escape the cancel button or closes the window.
+''' (else the accept) button. A window without that button is closed.
 ''' </summary>
 Public Class DialogCloser
     Implements IDisposable
@@ -95,8 +95,6 @@ Public Class DialogCloser
         Dim target As IButtonControl = Nothing
         If _key = Keys.Enter Then
             target = If(TryCast(f.ActiveControl, IButtonControl), f.AcceptButton) ' as the key would: the focused button first
-        ElseIf _key = Keys.Escape Then
-            target = f.CancelButton
         Else
             target = If(buttons.FirstOrDefault(Function(b) b.DialogResult = _answer),
                         buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = _answer.ToString()))
