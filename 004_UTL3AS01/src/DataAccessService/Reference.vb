@@ -3,30 +3,6 @@ Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.Xml.Serialization
 
-' These delegates are built once, with 009's proxies in UTL2WC02 (README, copies left out).
-#If False Then
-Namespace DataAccessService
-    
-    
-    ''' <summary>
-    ''' Both namespaces declare a delegate with this name, so importing both makes
-    ''' DoAccessCompletedEventHandler ambiguous and it has to be qualified.
-    ''' </summary>
-    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.4084.0")>  _
-    Public Delegate Sub DoAccessCompletedEventHandler(ByVal sender As Object, ByVal e As DoAccessCompletedEventArgs)
-    
-End Namespace
-
-Namespace DataAccessServiceB
-    
-    
-    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.4084.0")>  _
-    Public Delegate Sub DoAccessCompletedEventHandler(ByVal sender As Object, ByVal e As DoAccessCompletedEventArgs)
-    
-End Namespace
-
-#End If
-
 Namespace ProgramMaintenanceWebService
     
     '''<remarks/>
