@@ -119,6 +119,8 @@ Public Class LauncherStartTests
     <Fact>
     Public Sub WithoutLicenceFileTheWizardOpensAndLeavingItAborts()
         File.Delete(licenceFile)
+        ' The wizard reads the card companies when it opens (UTL2WC020401).
+        StubServer.Insert("card_kaisha", "card_kaisha_id", "0", "card_kaishamei", "VIP")
         Using first As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(UpdateCheckTests.BinDir, "UTL3AS01.exe") & """") With {.UseShellExecute = False})
             Try
                 Dim wizard As String = Window("初期登録 > ")
