@@ -47,6 +47,7 @@ Public Class Readme
             Using cfrm As Confirm = New Confirm
                 cfrm.ShowDialog(Me)
                 ' Whatever Confirm returns, this dialog closes as soon as Confirm is dismissed.
+                Enabled = True
                 tsbESC_Click(Me, EventArgs.Empty)
             End Using
 
