@@ -133,7 +133,14 @@ Public Class UTL3PM01Tests
                 Dim main As Type = GetType(SplashForm).Assembly.GetType("UTL3PM01.FlowControlModule")
                 Assert.True(CBool(main.GetMethod("ExecuteLogin", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)))
             End Using
-            Process.GetProcessById(LoginProcesses().Except(logins).Single()).Kill()
+            ' Mono's Process.Start returns before the child's exec, so its command line comes a moment later.
+            Dim started As Integer() = {}
+            For tries As Integer = 1 To 50
+                started = LoginProcesses().Except(logins).ToArray()
+                If started.Length > 0 Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Process.GetProcessById(started.Single()).Kill()
         Finally
             StubServer.Execute("DELETE FROM total_version WHERE total_version = @v", "v", version)
             StubServer.Execute("DELETE FROM pc_kanri WHERE pc_kobetsu_licence_id = @id", "id", licenceId)
