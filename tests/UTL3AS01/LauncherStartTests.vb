@@ -126,8 +126,13 @@ Public Class LauncherStartTests
                 Dim wizard As String = Window("初期登録 > ")
                 ' The user leaves the wizard: Esc, and Yes to its question.
                 Tool("xdotool", "key --window " & wizard & " Escape")
-                Tool("xdotool", "mousemove --window " & Window("Yes""") & " 10 10 click 1")
-                Assert.True(first.WaitForExit(30000))
+                ' The button's window is listed before it is shown, so a click can come too early: again until the exit.
+                Dim yes As String = Window("Yes""")
+                For tries As Integer = 1 To 15
+                    Tool("xdotool", "mousemove --window " & yes & " 10 10 click 1")
+                    If first.WaitForExit(2000) Then Exit For
+                Next
+                Assert.True(first.HasExited)
                 Assert.Equal(3, first.ExitCode)
             Finally
                 If Not first.HasExited Then first.Kill()
