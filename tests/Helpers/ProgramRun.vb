@@ -75,7 +75,16 @@ Public Class ProgramRun
         Return found
     End Function
 
-    Private Shared Function Tool(ByVal name As String, ByVal args As String) As String
+    ''' <summary>A log file as far as it is written ("" before it is made), while a program may still write it.</summary>
+    Public Shared Function ReadLog(ByVal file As String) As String
+        If Not IO.File.Exists(file) Then Return String.Empty
+        Using reader As New StreamReader(New FileStream(file, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+            Return reader.ReadToEnd()
+        End Using
+    End Function
+
+    ''' <summary>Runs a tool on the test's display and returns what it printed.</summary>
+    Friend Shared Function Tool(ByVal name As String, ByVal args As String) As String
         Dim psi As New ProcessStartInfo(name, args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
         Using p As Process = Process.Start(psi)
             Dim text As String = p.StandardOutput.ReadToEnd()

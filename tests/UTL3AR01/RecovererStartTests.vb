@@ -34,21 +34,10 @@ Public Class RecovererStartTests
         If Directory.Exists(home) Then Directory.Delete(home, True)
     End Sub
 
-    Private Function LogText() As String
-        If Not File.Exists(log) Then Return String.Empty
-        Using reader As New StreamReader(New FileStream(log, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
-            Return reader.ReadToEnd()
-        End Using
-    End Function
-
     ''' <summary>The first window on the screen with this name (any depth): id, width, height.</summary>
     Private Shared Function FindWindow(ByVal name As String) As String()
-        Dim psi As New ProcessStartInfo("xwininfo", "-root -tree") With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        Using p As Process = Process.Start(psi)
-            Dim m As Match = Regex.Match(p.StandardOutput.ReadToEnd(), "(0x[0-9a-f]+) """ & Regex.Escape(name) & """: \(.*?\)\s+(\d+)x(\d+)")
-            p.WaitForExit()
-            Return If(m.Success, {m.Groups(1).Value, m.Groups(2).Value, m.Groups(3).Value}, Nothing)
-        End Using
+        Dim m As Match = Regex.Match(ProgramRun.Tool("xwininfo", "-root -tree"), "(0x[0-9a-f]+) """ & Regex.Escape(name) & """: \(.*?\)\s+(\d+)x(\d+)")
+        Return If(m.Success, {m.Groups(1).Value, m.Groups(2).Value, m.Groups(3).Value}, Nothing)
     End Function
 
     Private Shared Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
@@ -71,7 +60,7 @@ Public Class RecovererStartTests
                                   Dim screen As String() = FindWindow("修復インストール > 説明")
                                   Thread.Sleep(500)
                                   ClickFromCorner(screen, 71, 15) ' 次へ (F8)
-                                  If Not WaitFor(Function() LogText().Contains("F8ボタン押下：終了")) Then Return
+                                  If Not WaitFor(Function() ProgramRun.ReadLog(log).Contains("F8ボタン押下：終了")) Then Return
                                   ClickFromCorner(screen, 19, 15) ' 終了 (Esc)
                                   If Not WaitFor(Function() FindWindow("Yes") IsNot Nothing) Then Return
                                   ClickFromCorner(FindWindow("Yes"), 10, 10)
@@ -83,7 +72,7 @@ Public Class RecovererStartTests
 
         Assert.Equal(3, run.ExitCode)
         Assert.Equal({"修復インストール"}, run.Boxes)
-        Dim text As String = LogText()
+        Dim text As String = ProgramRun.ReadLog(log)
         Assert.Contains("修復インストール説明文言取得：成功", text)
         Assert.Contains("Sorry チェック：成功", text)
         Assert.Contains("端末個別ライセンスＩＤ取得エラー：取得件数エラー", text)
@@ -110,7 +99,7 @@ Public Class RecovererStartTests
 
         config.Load(Path.Combine(bin, "renvofen.config"))
         Assert.Equal(ConfigReader.getConfigStr("defaultDomainSecondary"), DirectCast(config.SelectSingleNode("//add[@key='defaultDomain']"), XmlElement).GetAttribute("value"))
-        Dim text As String = LogText()
+        Dim text As String = ProgramRun.ReadLog(log)
         Assert.Contains("接続先データセンターの切替：成功", text)
         Assert.Contains("端末個別ライセンスＩＤ取得エラー：取得件数エラー", text)
         Assert.Contains("【終了ステータスコード：CantGetPcLicenceId】", text)
@@ -140,7 +129,7 @@ Public Class RecovererStartTests
                 first.WaitForExit()
             End Try
         End Using
-        Assert.Contains("多重起動チェック：失敗", LogText())
+        Assert.Contains("多重起動チェック：失敗", ProgramRun.ReadLog(log))
     End Sub
 
 End Class

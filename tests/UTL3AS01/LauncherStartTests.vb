@@ -44,12 +44,6 @@ Public Class LauncherStartTests
         If Directory.Exists(home) Then Directory.Delete(home, True)
     End Sub
 
-    Private Function LogText() As String
-        Using reader As New StreamReader(New FileStream(Path.Combine(home, "UTL", "log", "UTL3AS01.log"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
-            Return reader.ReadToEnd()
-        End Using
-    End Function
-
     ''' <summary>A key of renvofen.config; with a value, it is set first.</summary>
     Private Function Setting(ByVal key As String, Optional ByVal value As String = Nothing) As String
         Dim doc As New XmlDocument
@@ -67,7 +61,7 @@ Public Class LauncherStartTests
         Dim run As New ProgramRun("UTL3AS01.exe", "")
         Assert.Equal(exitCode, run.ExitCode)
         Assert.Equal({box}, run.Boxes)
-        Assert.Contains(logLine, LogText())
+        Assert.Contains(logLine, ProgramRun.ReadLog(Path.Combine(home, "UTL", "log", "UTL3AS01.log")))
     End Sub
 
     <Fact>
@@ -97,19 +91,10 @@ Public Class LauncherStartTests
         Assert.Equal(Setting("defaultDomainSecondary"), Setting("defaultDomain"))
     End Sub
 
-    ''' <summary>Runs a tool on the test's display and returns what it printed.</summary>
-    Private Shared Function Tool(ByVal name As String, ByVal args As String) As String
-        Using p As Process = Process.Start(New ProcessStartInfo(name, args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            Dim output As String = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Return output
-        End Using
-    End Function
-
     ''' <summary>The id of the first window whose name starts so, once one is there (60 s at most).</summary>
     Private Shared Function Window(ByVal name As String) As String
         For i As Integer = 1 To 300
-            Dim m As Match = Regex.Match(Tool("xwininfo", "-root -tree"), "^ +(0x[0-9a-f]+) """ & Regex.Escape(name), RegexOptions.Multiline)
+            Dim m As Match = Regex.Match(ProgramRun.Tool("xwininfo", "-root -tree"), "^ +(0x[0-9a-f]+) """ & Regex.Escape(name), RegexOptions.Multiline)
             If m.Success Then Return m.Groups(1).Value
             Threading.Thread.Sleep(200)
         Next
@@ -125,11 +110,11 @@ Public Class LauncherStartTests
             Try
                 Dim wizard As String = Window("初期登録 > ")
                 ' The user leaves the wizard: Esc, and Yes to its question.
-                Tool("xdotool", "key --window " & wizard & " Escape")
+                ProgramRun.Tool("xdotool", "key --window " & wizard & " Escape")
                 ' The button's window is listed before it is shown, so a click can come too early: again until the exit.
                 Dim yes As String = Window("Yes""")
                 For tries As Integer = 1 To 15
-                    Tool("xdotool", "mousemove --window " & yes & " 10 10 click 1")
+                    ProgramRun.Tool("xdotool", "mousemove --window " & yes & " 10 10 click 1")
                     If first.WaitForExit(2000) Then Exit For
                 Next
                 Assert.True(first.HasExited)

@@ -27,13 +27,6 @@ Public Class StartTests
         If Directory.Exists(home) Then Directory.Delete(home, True)
     End Sub
 
-    Private Function LogText() As String
-        If Not File.Exists(log) Then Return String.Empty
-        Using reader As New StreamReader(New FileStream(log, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
-            Return reader.ReadToEnd()
-        End Using
-    End Function
-
     <Fact>
     Public Sub MaintenanceAtBothCentresShowsTheCodesMessageAndNoScreen()
         StubServer.SetLifeCheck("primary", "sorry")
@@ -42,7 +35,7 @@ Public Class StartTests
         Dim run As New ProgramRun("UTL3IG01.exe", "")
 
         ' The box shows the message that the code logs just before it.
-        Dim text As String = LogText()
+        Dim text As String = ProgramRun.ReadLog(log)
         Assert.Single(run.Boxes)
         Assert.Contains("ただ今システムメンテナンス中のため、WEBサーバーに接続できません。", text)
         Assert.DoesNotContain("サポートツールの起動を開始します。", text)
@@ -64,10 +57,10 @@ Public Class StartTests
 
         Dim run As New ProgramRun(Path.Combine(copy, "UTL3IG01.exe"), "", meanwhile:=
             Sub()
-                If LogText().Contains("顧客ID及び端末個別ライセンスIDの取得に成功しました。") Then Process.Start("xdotool", "key Escape").WaitForExit()
+                If ProgramRun.ReadLog(log).Contains("顧客ID及び端末個別ライセンスIDの取得に成功しました。") Then Process.Start("xdotool", "key Escape").WaitForExit()
             End Sub)
 
-        Dim text As String = LogText()
+        Dim text As String = ProgramRun.ReadLog(log)
         Dim config As New XmlDocument
         config.Load(Path.Combine(copy, "renvofen.config"))
         Assert.Equal("http://127.0.0.1:8631/secondary", DirectCast(config.SelectSingleNode("//add[@key='defaultDomain']"), XmlElement).GetAttribute("value"))
