@@ -72,12 +72,11 @@ Friend Class ModuleList
     ''' <param name="inputString"></param>
     Private Function replaceEnvVal(ByVal inputString As String) As String
         Dim match As System.Text.RegularExpressions.Match = Nothing '「%」で囲まれた文字列検索（入力パラメータ「inputString」）
-        Dim buffer As String = String.Empty                         '環境変数値を格納するための文字列バッファー
         Dim returnValue As String = String.Empty                    '戻り値
 
-        ' The pattern is greedy, so it runs from the first "%" to the last. For example,
-        ' "%A%\x\%B%" becomes a single match, and the name looked up is "A\x\B".
-        Dim rgx As New System.Text.RegularExpressions.Regex("\%.*\%")
+        ' The pattern stops at the next "%", so each "%" pair is matched separately. For example,
+        ' "%A%\x\%B%" gives the two names "A" and "B".
+        Dim rgx As New System.Text.RegularExpressions.Regex("\%[^%]*\%")
 
         ' A Nothing input makes Regex.Match throw an ArgumentNullException.
         match = rgx.Match(inputString)
@@ -93,15 +92,13 @@ Friend Class ModuleList
             '引数の文字列内に「%」で囲まれた文字が見つかった場合
 
             '「%」判定文字を除去し、取得。（例：「%ProgramFiles(x86)%」⇒「ProgramFiles(x86)」）後環境変数に格納
-            buffer = Environment.GetEnvironmentVariable(match.ToString().Replace("%", ""))
-
-            '取得できた環境変数「buffer」を元値に置換し返却する
-            returnValue = inputString.Replace(match.ToString(), buffer)
+            '取得できた環境変数を元値に置換し返却する
+            returnValue = rgx.Replace(inputString, Function(m) If(Environment.GetEnvironmentVariable(m.ToString().Replace("%", "")), m.ToString()))
 
         End If
 
-        ' An undefined variable gives Nothing, and String.Replace with Nothing removes the matched
-        ' text. For example, "%UNSET%\m" becomes "\m".
+        ' An undefined variable gives Nothing, and its "%" pair is then kept as written. For
+        ' example, "%UNSET%\m" stays "%UNSET%\m".
         Return returnValue
 
     End Function
