@@ -9,6 +9,7 @@ Public Class UTL3PM0301
 
     Private _ErrorFlag As Boolean = False
     Private _ErrorMsg As String
+    Private _IsCancelEnd As Boolean = False                 'キャンセル終了フラグ
     Private _IsComplete As Boolean = False
     Private _IsButtonClicked As Boolean = False             'バグ№573 センター不具合 20151207
     Private _LockComplete As New System.Object
@@ -92,9 +93,12 @@ Public Class UTL3PM0301
                 'フォーム終了状態作成（Ｅｎｄｔｐｙｅ= AbortEnd）
                 FlowControlModule.EndTypeUTL3PM0301 = FlowControlModule.EndType.AbortEnd
                 LogWarn("バックグラウンド処理はビジーです。[IsBusy=" + bgwUTL3PM03.IsBusy.ToString() + "]")
+                'バックグラウンド処理の終了後に画面を閉じる
+                bgwUTL3PM03.CancelAsync()
+                e.Cancel = True
             End If
 
-            If Not Me.IsComplete Then
+            If Not Me.IsComplete AndAlso Not _IsCancelEnd Then
                 Me.ProgressBar1.Value = 0
                 'フォーム終了状態作成（Ｅｎｄｔｐｙｅ= AbortEnd）
                 FlowControlModule.EndTypeUTL3PM0301 = FlowControlModule.EndType.AbortEnd
@@ -241,6 +245,7 @@ Public Class UTL3PM0301
                 Me.ProgressBar1.Value = 0
                 'フォーム終了状態作成（Ｅｎｄｔｐｙｅ= CalcelEnd）
                 FlowControlModule.EndTypeUTL3PM0301 = FlowControlModule.EndType.CancelEnd
+                _IsCancelEnd = True
                 LogInfo("処理をキャンセルしました。")
                 MessageBox.Show("処理をキャンセルしました。", DialogTitle, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             ElseIf e.Cancelled AndAlso _ErrorFlag Then

@@ -74,7 +74,7 @@ Public Class UTL3PM03Tests
         Assert.Equal("処理をキャンセルしました。", Assert.Single(boxes).Text)
         Assert.True(File.Exists(dir & "m1/a.txt"))
         Assert.False(Directory.Exists(dir & "m2/"))
-        Assert.NotEqual(FlowControlModule.EndType.SuccessEnd, FlowControlModule.EndTypeUTL3PM0301)
+        Assert.Equal(FlowControlModule.EndType.CancelEnd, FlowControlModule.EndTypeUTL3PM0301)
     End Sub
 
     <Fact>
