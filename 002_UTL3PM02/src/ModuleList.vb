@@ -19,16 +19,15 @@ Public Class ModuleList
 
     Private Function replaceEnvVal(ByVal inputString As String) As String
 
-        ' The greedy match runs from the first % to the last %, and only that one span is
-        ' replaced. An unset variable returns Nothing, and Replace then removes the span.
-        Dim r As New Regex("\%.*\%")
+        ' Each %NAME% reference is matched on its own and replaced. An unset variable
+        ' returns Nothing, and the reference is then kept as written.
+        Dim r As New Regex("\%.*?\%")
         Dim str = r.Match(inputString)
 
         If String.IsNullOrEmpty(str.ToString) Then
             replaceEnvVal = inputString
         Else
-            Dim envStr = Environment.GetEnvironmentVariable(str.ToString.Replace("%", ""))
-            replaceEnvVal = inputString.Replace(str.ToString, envStr)
+            replaceEnvVal = r.Replace(inputString, Function(m As Match) If(Environment.GetEnvironmentVariable(m.Value.Replace("%", "")), m.Value))
         End If
 
     End Function
