@@ -21,6 +21,12 @@ Public Class UTL3PM0201
     '処理エラー終了時のメッセージ
     Private _ErrorMsg As String
 
+    'バックグラウンド処理中に画面が閉じられたらTrue
+    Private _IsFormClosed As Boolean = False
+
+    'キャンセル終了フラグ
+    Private _IsCancelEnd As Boolean = False
+
 #End Region
 
 #Region "内部処理終了フラグ種類"
@@ -113,12 +119,14 @@ Public Class UTL3PM0201
         SyncLock _LockComplete
 
             If BackgroundWorker1.IsBusy Then
+                _IsFormClosed = True
+                BackgroundWorker1.CancelAsync()
                 ProgressBar1.Value = 0
                 EndTypeUTL3PM0201 = EndTypeEnum.AbortEnd
                 AppLog.Warn(Me.GetType.Namespace, Environment.UserName, "バックグラウンド処理はビジーです。[IsBusy=" & BackgroundWorker1.IsBusy.ToString & "]")
             End If
 
-            If Not IsComplete Then
+            If Not IsComplete AndAlso Not _IsCancelEnd Then
                 ProgressBar1.Value = 0
                 EndTypeUTL3PM0201 = EndTypeEnum.AbortEnd
                 AppLog.Warn(Me.GetType.Namespace, Environment.UserName, "バックグラウンド処理が完了する前に画面が終了しました。[IsComplete=" & IsComplete.ToString & "]")
@@ -351,6 +359,8 @@ Public Class UTL3PM0201
     '正常終了及びキャンセル終了後、繁にもエラー発生による閉じる は全て画面は閉じることに変わりはない
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
 
+        If _IsFormClosed Then Exit Sub
+
         SyncLock _LockComplete
             If Not IsComplete AndAlso Not e.Cancelled Then
                 ProgressBar1.Value = 0
@@ -363,6 +373,7 @@ Public Class UTL3PM0201
             If e.Cancelled AndAlso Not _ErrorFlag Then
                 ProgressBar1.Value = 0
                 EndTypeUTL3PM0201 = EndTypeEnum.CancelEnd
+                _IsCancelEnd = True
                 AppLog.Info(Me.GetType.Namespace, Environment.UserName, "処理をキャンセルしました。")
                 MessageBox.Show("処理をキャンセルしました。", DialogTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 GoTo RETURNPOINT

@@ -55,7 +55,7 @@ Public Class UTL3PM02Tests
         Assert.Equal("処理をキャンセルしました。", Assert.Single(boxes).Text)
         Assert.True(File.Exists(dir & "m1/a.txt"))
         Assert.False(Directory.Exists(dir & "m2/"))
-        Assert.NotEqual(FlowControlModule.EndTypeEnum.SuccessEnd, FlowControlModule.EndTypeUTL3PM0201)
+        Assert.Equal(FlowControlModule.EndTypeEnum.CancelEnd, FlowControlModule.EndTypeUTL3PM0201)
     End Sub
 
     <Fact>
