@@ -124,7 +124,7 @@ Public Class DataAccessor
                 If Me.DataSet.Tables.Count = 0 OrElse Me.DataSet.Tables(Index).Columns.Count = 0 Then
                     Return 0
                 Else
-                    Return DataAccessor.DBNullSafeToInteger(Me.DataSet.Tables(Index).Rows(Index)(0))
+                    Return DataAccessor.DBNullSafeToInteger(Me.DataSet.Tables(Index).Rows(0)(0))
                 End If
             End Get
         End Property
@@ -308,7 +308,7 @@ Public Class DataAccessor
 
             Dim DBAEx As DataAccessResultException
 
-            If Me._LastResult Is Nothing OrElse Me._LastResult.DataSet.Tables.IndexOf("Status") = -1 Then
+            If Me._LastResult Is Nothing Then
                 Dim dsResult As New DataSet("Result")
                 Dim dtStatus As New DataTable("Status")
                 dtStatus.Columns.Add("SessionID", GetType(System.String))
@@ -322,10 +322,11 @@ Public Class DataAccessor
 
                 Me._LastResult = New DataAccessResult(dsResult)
             Else
-                If Me._LastResult.DataSet.Tables("Status").Rows(0).Item("ResultCode").ToString = "0" Then
-                    Me._LastResult.DataSet.Tables("Status").Rows.RemoveAt(0)
-                    Me._LastResult.DataSet.Tables("Status").Rows.Add(Nothing, 1, ex.GetType.FullName, ex.Message)
-                    Me._LastResult.DataSet.Tables("Status").AcceptChanges()
+                If Me._LastResult.StatusTable.Rows(0).Item("ResultCode").ToString = "0" Then
+                    Dim sid As String = Me._LastResult.SessionID
+                    Me._LastResult.StatusTable.Rows.RemoveAt(0)
+                    Me._LastResult.StatusTable.Rows.Add(sid, 1, ex.GetType.FullName, ex.Message)
+                    Me._LastResult.StatusTable.AcceptChanges()
                 End If
             End If
 
