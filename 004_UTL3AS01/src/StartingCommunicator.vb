@@ -358,6 +358,7 @@ Public Class StartingCommunicator : Inherits SuperDialog
             dotNetSubKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(REG_DOTNET_SETUP_10, False)
             If Not dotNetSubKey Is Nothing Then
                 tmpVersion = dotNetSubKey.GetValue(REG_DOTNET_INSTALL_10, String.Empty).ToString
+                dotNetSubKey.Close()
                 If tmpVersion = "1" Then ' インストールされている.
 
                     ' レジストリからバージョン取得を試みる.
@@ -365,6 +366,7 @@ Public Class StartingCommunicator : Inherits SuperDialog
                         dotNetSubKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(hotFixKey(i), False)
                         If Not dotNetSubKey Is Nothing Then
                             tmpVersion = dotNetSubKey.GetValue(REG_DOTNET_VERSION, String.Empty).ToString
+                            dotNetSubKey.Close()
                             If tmpVersion <> String.Empty Then
                                 ' Treats the last character as the service pack number and
                                 ' drops it together with the character before it, e.g.
@@ -392,6 +394,7 @@ Public Class StartingCommunicator : Inherits SuperDialog
             If Not dotNetSubKey Is Nothing Then
                 ' サブキーの数を取得.
                 Dim SubKeys As String() = dotNetSubKey.GetSubKeyNames()
+                dotNetSubKey.Close()
                 Dim HasSubKey As Integer = SubKeys.Count()
 
                 If HasSubKey > 0 Then
@@ -428,6 +431,7 @@ Public Class StartingCommunicator : Inherits SuperDialog
                                 ' adds nothing, while "1" adds " SP1".
                                 dotNetInfo += tmpVersion & IIf(i2 < SubKeys.Length - 1, "/", String.Empty).ToString
                             End If
+                            dotNetSubKey2.Close()
                         End If
                     Next
                 End If
