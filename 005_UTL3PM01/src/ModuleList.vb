@@ -110,21 +110,20 @@ Public Class ModuleList
 #Region "関数定義"
 
     ''' <summary>
-    ''' The greedy pattern matches from the first % to the last %. For example, "%APPDATA%\x" looks
+    ''' The pattern matches each %NAME% token separately. For example, "%APPDATA%\x" looks
     ''' up APPDATA and replaces the token. An undefined variable returns Nothing, so the token is
-    ''' removed. The input must not be Nothing.
+    ''' kept as written. The input must not be Nothing.
     ''' </summary>
     Private Function replaceEnvVal(ByVal inputString As String) As String
 
-        Dim myRegex As New Regex("\%.*\%")
+        Dim myRegex As New Regex("\%[^%]+\%")
         Dim myMatch As Match = myRegex.Match(inputString)
         'マッチ判定
         If String.IsNullOrEmpty(myMatch.ToString) Then
             ' Input with no %...% pair is returned unchanged.
             Return inputString
         Else
-            Dim envVal As String = System.Environment.GetEnvironmentVariable(myMatch.ToString.Replace("%", ""))
-            Return inputString.Replace(myMatch.ToString, envVal)
+            Return myRegex.Replace(inputString, Function(m As Match) If(System.Environment.GetEnvironmentVariable(m.Value.Replace("%", "")), m.Value))
         End If
 
     End Function
