@@ -22,6 +22,9 @@ Public Class UTL3PM0101
     ''' </summary>
     Private _ErrorMsg As String = String.Empty
 
+    'キャンセル終了フラグ
+    Private _IsCancelEnd As Boolean = False
+
     '処理完了フラグ
     Private _IsComplete As Boolean = False
     Private Property IsComplete() As Boolean
@@ -110,7 +113,7 @@ Public Class UTL3PM0101
             End If
 
             'バックグラウンド処理が完了処理を終える前に呼ばれた場合異常終了
-            If IsComplete = False Then
+            If IsComplete = False AndAlso _IsCancelEnd = False Then
                 ProgressBar1.Value = 0
                 EndTypeUTL3PM0101 = EndTypeEnum.AbortEnd
                 AppLog.Warn(Me.GetType.Namespace, Environment.UserName, "バックグラウンド処理が完了する前に画面が終了しました。[IsComplete=" & IsComplete.ToString() & "]")
@@ -213,6 +216,7 @@ Public Class UTL3PM0101
             ElseIf e.Cancelled AndAlso _ErrorFlag = False Then
                 ProgressBar1.Value = 0
                 EndTypeUTL3PM0101 = EndTypeEnum.CancelEnd
+                _IsCancelEnd = True
                 'キャンセル終了
                 AppLog.Info(Me.GetType.Namespace, Environment.UserName, "処理をキャンセルしました。")
                 MessageBox.Show("処理をキャンセルしました。", DialogTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)

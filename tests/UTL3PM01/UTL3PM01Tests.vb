@@ -59,6 +59,12 @@ Public Class UTL3PM01Tests
     End Sub
 
     <Fact>
+    Public Sub LocalPathTakesEachVariableAndKeepsAnUnsetOne()
+        Environment.SetEnvironmentVariable("PM01_SUB", "sub")
+        Assert.Equal(Environment.GetEnvironmentVariable("HOME") & "/sub/%PM01_UNSET%/", Item("%HOME%/%PM01_SUB%/%PM01_UNSET%/", "f", 1).LocalPath)
+    End Sub
+
+    <Fact>
     Public Sub EscBeforeTheFetchCancels()
         FlowControlModule.ModuleList = Nothing
         Dim form As New UTL3PM0101()
@@ -70,7 +76,7 @@ Public Class UTL3PM01Tests
                                                      Monitor.Exit(started)
                                                  End Sub)
         Assert.Equal("処理をキャンセルしました。", Assert.Single(boxes).Text)
-        Assert.NotEqual(FlowControlModule.EndTypeEnum.SuccessEnd, FlowControlModule.EndTypeUTL3PM0101)
+        Assert.Equal(FlowControlModule.EndTypeEnum.CancelEnd, FlowControlModule.EndTypeUTL3PM0101)
         Assert.Null(FlowControlModule.ModuleList)
     End Sub
 
