@@ -18,6 +18,8 @@ Public Class UTL3PM0102
     Private _IsButtonClicked As Boolean = False
     Private _LockComplete As Object = New Object
     Private _LockButtonClick As Object = New Object
+    Private _IsClosed As Boolean = False
+    Private _IsCancelled As Boolean = False
 
     '=================================================
     'プロパティ定義
@@ -79,6 +81,7 @@ Public Class UTL3PM0102
 
             If BackgroundWorker1.IsBusy Then
                 '異常終了
+                BackgroundWorker1.CancelAsync()
                 ProgressBar1.Value = 0
                 EndTypeUTL3PM0102 = EndTypeEnum.AbortEnd
                 Logger.AppLog.Warn(Me.GetType.Namespace, Environment.UserName,
@@ -87,7 +90,7 @@ Public Class UTL3PM0102
             End If
 
 
-            If IsComplete = False Then
+            If IsComplete = False AndAlso _IsCancelled = False Then
                 '異常終了
                 ProgressBar1.Value = 0
                 EndTypeUTL3PM0102 = EndTypeEnum.AbortEnd
@@ -95,6 +98,7 @@ Public Class UTL3PM0102
                                    "バックグラウンド処理が完了する前に画面が終了しました。[IsComplete=" & _
                                    IsComplete.ToString & "]")
             End If
+            _IsClosed = True
         End SyncLock
 
     End Sub
@@ -104,7 +108,7 @@ Public Class UTL3PM0102
     Private Sub BackgroundWorker1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         Dim moduleArgsList As New List(Of String)
         Dim l_TotalModuleCount As Integer = FlowControlModule.ModuleList.Count
-        Dim l_CheckedCount As Integer = 1
+        Dim l_CheckedCount As Integer = 0
         Dim l_CheckOutPercent As Integer = 0
 
         Try
@@ -147,14 +151,14 @@ Public Class UTL3PM0102
                     End If
 
 
+                    'モジュールをなめてるカウンタ
+                    l_CheckedCount += 1
+
                     '進捗率の計算
                     l_CheckOutPercent = CInt(l_CheckedCount / l_TotalModuleCount * 100)
 
                     '途中経過の表示
-                    BackgroundWorker1.ReportProgress(l_CheckOutPercent, makeLavelFilePerFile(l_CheckedCount - 1, l_TotalModuleCount))
-
-                    'モジュールをなめてるカウンタ
-                    l_CheckedCount += 1
+                    BackgroundWorker1.ReportProgress(l_CheckOutPercent, makeLavelFilePerFile(l_CheckedCount, l_TotalModuleCount))
 
                     Logger.AppLog.Debug(Me.GetType.Namespace, Environment.UserName, _
                                         ".....差分チェック終了")
@@ -185,7 +189,7 @@ Public Class UTL3PM0102
             Next
             '更新対象リストをUTL3PM02引き渡し用に文字列化
             FlowControlModule.UTL3PM02_Args = String.Join(",", moduleArgsList.ToArray())
-            BackgroundWorker1.ReportProgress(100, makeLavelFilePerFile(l_CheckedCount - 1, l_TotalModuleCount))
+            BackgroundWorker1.ReportProgress(100, makeLavelFilePerFile(l_CheckedCount, l_TotalModuleCount))
             Logger.AppLog.Info(Me.GetType.Namespace, Environment.UserName, _
                                "モジュールリストとローカルファイルの差分チェックが終了しました。")
 
@@ -215,6 +219,10 @@ Public Class UTL3PM0102
         'バックグラウンド処理が正常に終わる前に処理が完了した場合
         SyncLock _LockComplete
 
+            If _IsClosed Then
+                Exit Sub
+            End If
+
             If IsComplete = False AndAlso e.Cancelled = False Then
                 ProgressBar1.Value = 0
                 EndTypeUTL3PM0102 = EndTypeEnum.AbortEnd
@@ -229,6 +237,7 @@ Public Class UTL3PM0102
             If e.Cancelled = True AndAlso _ErrorFlag = False Then
                 ProgressBar1.Value = 0
                 EndTypeUTL3PM0102 = EndTypeEnum.CancelEnd
+                _IsCancelled = True
                 Logger.AppLog.Info(Me.GetType.Namespace, Environment.UserName,
                                    "処理をキャンセルしました。")
                 MessageBox.Show("処理をキャンセルしました。", _
