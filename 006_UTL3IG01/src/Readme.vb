@@ -72,13 +72,16 @@ Public Class Readme
         Select Case keyData
             Case Keys.Escape
                 tsbESC.PerformClick()
+                Return True
             Case Keys.F1
                 tsbF1.PerformClick()
+                Return True
             Case Keys.F8
                 tsbF8.PerformClick()
+                Return True
         End Select
 
-        ' Handled keys are still passed on to the base class, and the result comes from it.
+        ' Other keys are passed on to the base class, and the result comes from it.
         Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
 #End Region
@@ -305,6 +308,7 @@ Public Class Readme
             ' then.
             proc.WaitForExit()
             appRC = proc.ExitCode
+            proc.Dispose()
 
             Utils.LogInfo("接続先切替アプリケーションRC：" & appRC)
 
