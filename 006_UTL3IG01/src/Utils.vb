@@ -312,6 +312,14 @@ Public MustInherit Class Utils
         Catch ex As Exception
             Utils.showErrorAndExit("ファイル圧縮処理に失敗しました。" & vbNewLine _
                                    & "【エラー情報】" & ex.Message)
+            If zip IsNot Nothing Then
+                zip.Close()
+                zip = Nothing
+            End If
+            Pathes.WorkZip.Refresh()
+            If Pathes.WorkZip.Exists Then
+                Pathes.WorkZip.Delete()
+            End If
         Finally
             If zip IsNot Nothing Then
                 zip.Close()
@@ -325,7 +333,14 @@ Public MustInherit Class Utils
     ''' </summary>
     Public Shared Sub mailWorkZip(ByVal handle As IntPtr)
         Dim pwd As String = getWorkZipPwd()
+        If pwd = String.Empty Then
+            Return
+        End If
         createWorkZip(pwd)
+        Pathes.WorkZip.Refresh()
+        If Not Pathes.WorkZip.Exists Then
+            Return
+        End If
 
         Dim sess As IntPtr = IntPtr.Zero
         Try
@@ -367,7 +382,11 @@ Public MustInherit Class Utils
 
                 ' MapiDialog shows the message to the user, who sends or cancels it. Nothing is
                 ' sent without that window.
-                Mapi.MAPISendMail(sess, handle, mail, Mapi.MapiDialog, 0)
+                ' A return of 1 means the user cancelled the window.
+                Dim rc = Mapi.MAPISendMail(sess, handle, mail, Mapi.MapiDialog, 0)
+                If rc <> 0 AndAlso rc <> 1 Then
+                    Throw New InvalidOperationException
+                End If
             Finally
                 If mail.originator <> IntPtr.Zero Then
                     ' DestroyStructure frees the strings that StructureToPtr allocated inside each
@@ -437,6 +456,7 @@ Public MustInherit Class Utils
             End If
             'Install 1.0?
             strVer = RegKey.GetValue(REG_DOTNET_INSTALL_10, String.Empty).ToString()
+            RegKey.Close()
             If strVer <> "1" Then
                 Exit Try
             End If
@@ -444,6 +464,7 @@ Public MustInherit Class Utils
                 RegKey = Registry.LocalMachine.OpenSubKey(strKeyName, False)
                 If Not RegKey Is Nothing Then
                     strVer = RegKey.GetValue(REG_DOTNET_VERSION_10, String.Empty).ToString()
+                    RegKey.Close()
                     If strVer <> String.Empty Then
                         ' The Version value needs at least two characters. When the last character
                         ' is "0", the last two characters are dropped. Otherwise they become "SP"
@@ -477,6 +498,7 @@ Public MustInherit Class Utils
                 Exit Try
             End If
             SubKeyNames = RegKey.GetSubKeyNames
+            RegKey.Close()
             If SubKeyNames.Count <= 0 Then
                 Exit Try
             End If
@@ -506,6 +528,7 @@ Public MustInherit Class Utils
                         strOut &= strVer
                         [out].WriteLine(strOut)
                     End If
+                    RegKey2.Close()
                 End If
             Next
         Catch ex As Exception
@@ -536,6 +559,8 @@ Public MustInherit Class Utils
             [out].WriteLine(strOut)
         Catch ex As Exception
             Throw ex
+        Finally
+            If RegKey IsNot Nothing Then RegKey.Close()
         End Try
 
         ' .NET v4.0 以降（Full）
@@ -548,7 +573,7 @@ Public MustInherit Class Utils
             If strVer <> "1" Then Exit Sub
             strVer = RegKey.GetValue(REG_DOTNET_V4_VERSION, String.Empty).ToString()
             If strVer = "0" OrElse strVer = String.Empty Then
-                strVer = REG_DOTNET_SETUP_V4_CLIENT
+                strVer = REG_DOTNET_SETUP_V4_FULL
             End If
             strOut = String.Format(".NET Framework v4 Full {0}", strVer)
 
@@ -561,6 +586,8 @@ Public MustInherit Class Utils
             [out].WriteLine(strOut)
         Catch ex As Exception
             Throw ex
+        Finally
+            If RegKey IsNot Nothing Then RegKey.Close()
         End Try
     End Sub
 
@@ -580,7 +607,7 @@ Public MustInherit Class Utils
     Private Shared Sub writeCRFileVer(ByVal dir As DirectoryInfo)
         ' Lists every file under the parent of this executable's folder, recursively, one line per
         ' file: "path<TAB>file version<TAB>last write time". A version is read only for .exe and
-        ' .dll files. Errors while listing are swallowed, and the copy steps below still run.
+        ' .dll files. Errors while listing are logged, and only the folder copy below still runs.
         Dim tmpstr As String = String.Empty
         Dim alFiles As ArrayList = Nothing
         Dim strExten As String = String.Empty
@@ -588,6 +615,7 @@ Public MustInherit Class Utils
         Dim fInfo As FileInfo
         Dim strLastUpdate As String = String.Empty
         Dim allFiles As String()
+        Dim listed As Boolean = False
 
         Try
             ' 個々のファイル情報を作成 ################################################################
@@ -627,19 +655,22 @@ Public MustInherit Class Utils
                     file.Close()
                 End Try
             End Using
+            listed = True
         Catch ex As Exception
-
+            Utils.LogError("ファイルバージョン情報の作成に失敗しました。", ex)
         Finally
             If Not alFiles Is Nothing Then alFiles.Clear()
 
             alFiles = Nothing
         End Try
 
-        copyDir(dir, combinePath(Application.ExecutablePath, "RENVOFEN", ConfigReader.getConfigStr("Shouhinmei")), "*")
+        copyDir(dir, combinePath(Application.StartupPath, "RENVOFEN", ConfigReader.getConfigStr("Shouhinmei")), "*")
 
         ' This copy runs after the Using block has closed the list, so the copied file holds the
         ' complete content.
-        copyDir(dir, combinePath(Utils.Pathes.CurrentUserAppDataPath, My.Settings.file_version_dir), My.Settings.file_version_file)
+        If listed Then
+            copyDir(dir, combinePath(Utils.Pathes.CurrentUserAppDataPath, My.Settings.file_version_dir), My.Settings.file_version_file)
+        End If
 
     End Sub
 
@@ -777,7 +808,9 @@ Public MustInherit Class Utils
             subkey = key.OpenSubKey(name)
             displayName = subkey.GetValue("DisplayName")
             If Not displayName Is Nothing AndAlso subkey.GetValue("ParentKeyName") Is Nothing Then appList.Add(displayName.ToString)
+            subkey.Close()
         Next
+        key.Close()
         appList.Sort()
 
         For Each app As Object In appList
@@ -903,7 +936,7 @@ Public MustInherit Class Utils
             Namespace_ = "UTL3IG01"
             Classname = "Readme"
             HelpContextId = Utils.getContextId(Namespace_, Classname)
-            Help.ShowHelp(New Control(), HelpFileFullPath, HelpNavigator.TopicId, HelpContextId)
+            Help.ShowHelp(Nothing, HelpFileFullPath, HelpNavigator.TopicId, HelpContextId)
 
         Catch ex As Exception
             Utils.showError("ヘルプファイルの表示に失敗しました。")
@@ -1015,6 +1048,7 @@ Public MustInherit Class Utils
             ' This call blocks the calling thread until the switcher process ends.
             p.WaitForExit()
             exitCode = p.ExitCode
+            p.Dispose()
             Utils.LogInfo("接続先切替アプリケーションRC：" & exitCode)
             If exitCode = 0 Then
                 ret = True

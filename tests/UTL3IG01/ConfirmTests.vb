@@ -76,4 +76,25 @@ Public Class ConfirmTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub F8WithoutTheLicenceFileShowsItsErrorAndMakesNoArchive()
+        Dim zipFile As String = Path.Combine(Path.GetTempPath(), "UTL3IG01.zip")
+        File.Delete(zipFile)
+        File.Delete(Path.Combine(SupportToolData.AllUsers, "Application Data", "CASH RADAR for SaaS", "dranolix_licence.txt"))
+        Using closer As New DialogCloser(DialogResult.OK)
+            ' The code ends the application after the error (Application.Exit), so the screen runs as
+            ' the main window of a thread of its own.
+            Dim run As New Threading.Thread(Sub()
+                                                Dim screen As New Confirm()
+                                                AddHandler screen.Shown, Sub() screen.BeginInvoke(New Action(AddressOf screen.tsbF8.PerformClick))
+                                                Application.Run(screen)
+                                            End Sub)
+            run.SetApartmentState(Threading.ApartmentState.STA)
+            run.Start()
+            Assert.True(run.Join(TimeSpan.FromSeconds(30)))
+            Assert.DoesNotContain("メールソフト", Assert.Single(closer.Seen).Text)
+        End Using
+        Assert.False(File.Exists(zipFile))
+    End Sub
+
 End Class
