@@ -203,15 +203,15 @@ Partial Public Class InitialRegister
                         ' and Shift+Tab.
                         Dim isForward As Boolean = DirectCast(IIf((ModifierKeys And Keys.Shift) = Keys.Shift, False, True), Boolean)
                         Dim acCtrl As Control = Me.ActiveControl
-                        ' At the end of the tab order this can return Nothing. The type check
-                        ' below then throws, the Catch only logs it, and focus stays where it was.
+                        ' At the end of the tab order this can return Nothing. Selection then
+                        ' starts from the active control and wraps around.
                         Dim nxtCtrl As Control = MyBase.GetNextControl(acCtrl, isForward)
 
                         ' GetNextControl follows tab order over every control, so a button can
                         ' come next. In that case selection restarts from the button, so Enter
                         ' skips it and lands on the next stop. Only one button is skipped; two in
                         ' a row leave focus on the second.
-                        If nxtCtrl.GetType() Is GetType(Button) Then
+                        If nxtCtrl IsNot Nothing AndAlso nxtCtrl.GetType() Is GetType(Button) Then
                             MyBase.SelectNextControl(nxtCtrl, isForward, True, True, True)
                         Else
                             MyBase.SelectNextControl(acCtrl, isForward, True, True, True)
