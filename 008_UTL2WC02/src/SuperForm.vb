@@ -310,7 +310,7 @@ Public Class SuperForm
             ContextId = getContextId(strNameSpace, strClassName)
 
             'ヘルプファイル表示
-            System.Windows.Forms.Help.ShowHelp(New Control, filePath, HelpNavigator.TopicId, ContextId)
+            System.Windows.Forms.Help.ShowHelp(Me, filePath, HelpNavigator.TopicId, ContextId)
         Catch oExcept As Exception
             Logger.AppLog.Error(Me.GetType.Namespace, "XXXXXXXXXXXXXXXX", "ヘルプファイルの表示に失敗しました。" _
                          & "【メソッド】" & MethodInfo.GetCurrentMethod.Name _
