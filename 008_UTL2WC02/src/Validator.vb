@@ -82,7 +82,7 @@ Public Class Validator
             If chkString.Length = 0 Then
                 Exit Try
             End If
-            If System.Text.RegularExpressions.Regex.IsMatch(chkString, "^[\w\.\-]*@[\w\.\-]+$") = False Then
+            If System.Text.RegularExpressions.Regex.IsMatch(chkString, "^[\w\.\-]+@[\w\.\-]+$") = False Then
                 isNG = False
             End If
         Catch ex As Exception
