@@ -2153,8 +2153,6 @@ Public Class ApplicationRecoverer
             If failureList IsNot Nothing AndAlso _
                failureList.Count <> 0 Then
                 blnRetCode = False
-            Else
-                blnRetCode = True
             End If
 
             ' カレントディレクトリを元に戻す
@@ -2288,8 +2286,6 @@ Public Class ApplicationRecoverer
             If failureList IsNot Nothing AndAlso _
                failureList.Count <> 0 Then
                 blnRetCode = False
-            Else
-                blnRetCode = True
             End If
 
             ' カレントディレクトリを元に戻す
@@ -2839,6 +2835,7 @@ GET_PROCESSOR_INFO:
             If Not IsNothing(oRegKey) Then
                 ' [Install]　v1.0.3705 インストール状態：1 インストール 0 未インストール
                 theAttribute = oRegKey.GetValue(REG_DOTNET_INSTALL, String.Empty).ToString
+                oRegKey.Close()
 
                 If theAttribute = "1" Then
                     Dim intI10 As Integer = 0
@@ -2855,6 +2852,7 @@ GET_PROCESSOR_INFO:
                             ' バージョン情報の取得処理　取得文字列は v1.03705.0[.0],v1.03705.1,v1.03705.2
                             ' OR nullを""、SP1の際は".1"だけなので整形
                             theAttribute = oRegKey.GetValue(REG_DOTNET_VERSION, String.Empty).ToString
+                            oRegKey.Close()
 
                             ' Example: "1.0.3705.0" becomes "v1.0.3705/", and "1.0.3705.2" becomes
                             ' "v1.0.3705 SP2/". The last two characters are always cut, and a last
@@ -2942,12 +2940,14 @@ GET_PROCESSOR_INFO:
                                 dotNetInfo = dotNetInfo & theAttribute & _
                                              IIf(intI < (allSubKeys.Length - 1), "/", String.Empty).ToString
                             End If
+                            oRegKeySub.Close()
                         End If
                     Next
 
                     ' 成功終了
                     blnRetCode = True
                 End If
+                oRegKey.Close()
             End If
 
         Catch ex As Exception
@@ -3169,6 +3169,7 @@ GET_PROCESSOR_INFO:
             ' Blocks until the switcher exits. The splash was already hidden by the caller.
             p.WaitForExit()
             intReturnCode = p.ExitCode
+            p.Dispose()
             LogInfo("接続先切替アプリケーションRC：" & intReturnCode)
 
             If intReturnCode = 0 Then

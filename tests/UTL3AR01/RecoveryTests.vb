@@ -53,6 +53,15 @@ Public Class RecoveryTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub RepairWithoutTheInstallFolderReportsAFailure()
+        Using data As New RecovererData(), form As New ApplicationRecoverer()
+            File.Delete(data.VersionFile)
+            RecovererData.Prepare(form, "startmenu")
+            Assert.False(CBool(RecovererData.Invoke(form, "DeleteModules", New ArrayList)))
+        End Using
+    End Sub
+
     ''' <summary>The uninstall screen without its Load, which holds the licence check.</summary>
     Private Class BehindLicenceCheck
         Inherits ApplicationRecoverer
