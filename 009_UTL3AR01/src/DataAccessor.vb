@@ -302,7 +302,7 @@ Public Class DataAccessor : Implements IDisposable
 
       '例外発生による正常でない応答をでっち上げる
 
-      If _LastResult Is Nothing OrElse _LastResult.DataSet.Tables.IndexOf("Status") = -1 Then
+      If _LastResult Is Nothing Then
         Dim ds As New DataSet("Result")
         Dim dt As New DataTable("Status")
 
@@ -317,10 +317,11 @@ Public Class DataAccessor : Implements IDisposable
         _LastResult = New DataAccessResult(ds)
       Else
         ' 成功ならエラーモードのResultCodeにする
-        If _LastResult.DataSet.Tables("Status").Rows(0)("ResultCode").ToString = "0" Then
-          _LastResult.DataSet.Tables("Status").Rows.RemoveAt(0)
-          _LastResult.DataSet.Tables("Status").Rows.Add(Nothing, 1, ex.GetType.FullName, ex.Message)
-          _LastResult.DataSet.Tables("Status").AcceptChanges()
+        If _LastResult.StatusTable.Rows(0)("ResultCode").ToString = "0" Then
+          Dim sid As String = _LastResult.SessionID
+          _LastResult.StatusTable.Rows.RemoveAt(0)
+          _LastResult.StatusTable.Rows.Add(sid, 1, ex.GetType.FullName, ex.Message)
+          _LastResult.StatusTable.AcceptChanges()
         End If
       End If
 
@@ -1053,10 +1054,10 @@ Public Class DataAccessor : Implements IDisposable
     ''' ------------------------------------------
     ReadOnly Property AffectedRowCount(ByVal Index As Integer) As Integer Implements IDataNonQueryResult.AffectedRowCount
       Get
-        If DataSet.Tables.Count = 0 OrElse DataSet.Tables(0).Columns.Count = 0 Then
+        If DataSet.Tables.Count = 0 OrElse DataSet.Tables(Index).Columns.Count = 0 Then
           Return 0
         Else
-          Return DBNullSafeToInteger(DataSet.Tables(0).Rows(Index)(0))
+          Return DBNullSafeToInteger(DataSet.Tables(Index).Rows(0)(0))
         End If
       End Get
     End Property

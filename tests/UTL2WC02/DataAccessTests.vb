@@ -44,6 +44,7 @@ Public Class DataAccessTests
             Assert.Equal(0, b.ResultCode)
             Assert.Equal({1, 0}, {b.DataSet.Tables(0).Rows(0)(0), b.DataSet.Tables(2).Rows(0)(0)})
             Assert.Equal(3, b.DataSet.Tables.Count)
+            Assert.Equal(0, b.AffectedRowCount(2))
             Assert.Equal(1, StubServer.Query("SELECT * FROM kanri_group WHERE kanri_group_id = @g", "g", "G" & id).Rows.Count)
         End Using
     End Sub
@@ -59,6 +60,19 @@ Public Class DataAccessTests
             Assert.Equal(1, r.ResultCode)
             Assert.Contains("UNIQUE", r.SQLErrorMessage)
             Assert.Contains("UNIQUE", r.ErrorMessage)
+        End Using
+
+        ' A site that stops answering during a session: the failed status keeps the session, so
+        ' it can be closed when the site answers again.
+        Using accessor As New DataAccessor(KanriInfo(""))
+            Dim session As String = accessor.Open().SessionID
+            Dim service As Object = GetType(DataAccessor).GetField("Service", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(accessor)
+            Dim url As String = service.Url
+            service.Url = "http://127.0.0.1:9/none"
+            Assert.Equal(1, accessor.ExecuteQuery("UTL2WC020401").ResultCode)
+            service.Url = url
+            Assert.Equal(session, accessor.SessionID)
+            Assert.Equal(0, accessor.Close().ResultCode)
         End Using
 
         ' A site that does not answer: the accessor makes up the failed status itself.
