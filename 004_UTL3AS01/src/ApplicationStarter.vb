@@ -791,6 +791,7 @@ Public Class ApplicationStarter
             proc.WaitForExit()
 
             rtProc = proc.ExitCode
+            proc.Dispose()
 
             LogInfo("接続先切替アプリケーションRC：" & rtProc)
 
