@@ -126,15 +126,19 @@ Public Class Confirm
         Select Case keyData
             Case Keys.Escape
                 tsbESC.PerformClick()
+                Return True
             Case Keys.F1
                 tsbF1.PerformClick()
+                Return True
             Case Keys.F7
                 tsbF7.PerformClick()
+                Return True
             Case Keys.F8
                 tsbF8.PerformClick()
+                Return True
         End Select
 
-        ' The key is still passed on to the base class after the button click.
+        ' Other keys are passed on to the base class.
         Return MyBase.ProcessCmdKey(msg, keyData)
 
     End Function
