@@ -185,7 +185,7 @@ Public Class SuperForm
             strContextId = getContextId(strNamespace, strClassName)
 
             'Helpオブジェクトを生成し、指定されたコンテキストIDのヘルプトピック表示
-            System.Windows.Forms.Help.ShowHelp(New Control, strFileName, HelpNavigator.TopicId, strContextId)
+            System.Windows.Forms.Help.ShowHelp(Me, strFileName, HelpNavigator.TopicId, strContextId)
         Catch ex As Exception
             'ログファイルを出力
             Logger.AppLog.Error(Me.GetType.Namespace _
