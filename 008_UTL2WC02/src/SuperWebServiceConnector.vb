@@ -80,10 +80,10 @@ Public Class SuperWebServiceConnector
             '管理情報が、ログイン直後（業務系システム稼働情報テーブルの登録以前）である可能性をかんがみて、
             'ユーザーIDの必須チェック（[0000000001]で初期化されることによる）
             'パスするAPIIDの設定ファイルのSSOパス対応(StundBy計画)
-            If ConfigReader.getConfigStr("ssoPassAppId").IndexOf(active_kanriInfo.Item("active_appId").ToString, 0) = -1 Then
-                ' Reached only when active_appId is not a substring of ssoPassAppId, so any listed
-                ' ID skips the user ID check. A missing key makes ToString throw, which is handled
-                ' by the Catch.
+            If Array.IndexOf(ConfigReader.getConfigStr("ssoPassAppId").Split(","c), active_kanriInfo.Item("active_appId").ToString) = -1 Then
+                ' Reached only when active_appId is not one of the comma-separated IDs of
+                ' ssoPassAppId, so a listed ID skips the user ID check. A missing key makes
+                ' ToString throw, which is handled by the Catch.
                 If String.IsNullOrEmpty(active_kanriInfo.Item("user_kanriUserId").ToString()) Then
                     strErrMag = "管理情報の取得に失敗"
                     table.Rows.Add()                        'レコード追加
