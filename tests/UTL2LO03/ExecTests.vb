@@ -3,7 +3,7 @@ Imports System.Text
 Imports UTL2LO03
 Imports Xunit
 
-' Job 2 of UTL2LO03: Exec, the log4net-free logger, set up by the test's app.config
+' UTL2LO03: Exec, the log4net-free logger, set up by the test's app.config
 ' (LogLevel Warn, append, 200B, two backups).
 Public Class ExecTests
 

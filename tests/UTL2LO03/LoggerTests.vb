@@ -2,7 +2,7 @@ Imports System.IO
 Imports UTL2LO03
 Imports Xunit
 
-' Job 1 of UTL2LO03: the programs set two environment keys, configure log4net and log.
+' UTL2LO03: the programs set two environment keys, configure log4net and log.
 Public Class LoggerTests
 
     <Fact>

@@ -4,7 +4,7 @@ Imports UTL2WC02
 Imports UTL3AS02
 Imports Xunit
 
-' Job 2 of UTL2WC02: what SuperForm gives every form built on it: the company site for later web
+' UTL2WC02: what SuperForm gives every form built on it: the company site for later web
 ' service calls, catalogue messages, and the function-key images of the user's colour pattern.
 Public Class BaseFormTests
 

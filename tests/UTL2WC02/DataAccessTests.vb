@@ -1,7 +1,7 @@
 Imports UTL2WC02
 Imports Xunit
 
-' Job 1 of UTL2WC02: DataAccessor sends each SQL ID with its named parameters to DoAccess of the
+' UTL2WC02: DataAccessor sends each SQL ID with its named parameters to DoAccess of the
 ' DataAccessService at the site of the management information (SuperWebServiceConnector) and hands
 ' back the result tables, the counts and the errors.
 Public Class DataAccessTests

@@ -2,7 +2,7 @@ Imports System.IO
 Imports UTL2WC02
 Imports Xunit
 
-' Job 3 of UTL2WC02: StartingCommunicator reads this machine's OS, .NET and suite versions, which
+' UTL2WC02: StartingCommunicator reads this machine's OS, .NET and suite versions, which
 ' the first registration and the launcher send to the server.
 Public Class MachineInformationTests
 

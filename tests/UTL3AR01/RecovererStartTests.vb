@@ -5,7 +5,7 @@ Imports System.Xml
 Imports UTL3AS02
 Imports Xunit
 
-' Jobs 1, 3 and 5 of UTL3AR01: the built exe under mono, as the Start menu (/startmenu) and the
+' UTL3AR01: the built exe under mono, as the Start menu (/startmenu) and the
 ' uninstaller (/uninstall) start it. A licence file is in place; the stand-in finds no PC licence
 ' for it (UTL3AR010301), so each run ends at the licence check.
 Public Class RecovererStartTests

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports UTL3AR01
 Imports Xunit
 
-' Jobs 2, 4 and 6 of UTL3AR01 on ApplicationRecoverer in this process. The licence check stays in
+' UTL3AR01 on ApplicationRecoverer in this process. The licence check stays in
 ' force (the stand-in finds no PC licence), so the repair and uninstall work begins behind it: the
 ' code after the check runs with the IDs the check would hand on.
 Public Class RecoveryTests

@@ -4,7 +4,7 @@ Imports System.Xml
 Imports UTL2WC02
 Imports Xunit
 
-' Job 1 of UTL3AS01: the launcher's start, the built exe under mono from Main: splash, sorry check,
+' UTL3AS01: the launcher's start, the built exe under mono from Main: splash, sorry check,
 ' already running, data-centre switch, data folders, licence file. With a licence file it ends at
 ' the licence lookup (UTL2WC020001), which the stand-in refuses; without one the registration
 ' wizard of UTL2WC02 opens. Its log goes to Mono's ApplicationData, here a folder of the test.

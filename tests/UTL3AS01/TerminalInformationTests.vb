@@ -5,7 +5,7 @@ Imports System.Xml
 Imports UTL2WC02
 Imports Xunit
 
-' Job 2 of UTL3AS01, behind the licence check (shared/DESIGN.md "Licence policy"): the steps of
+' UTL3AS01, behind the licence check (shared/DESIGN.md "Licence policy"): the steps of
 ' StartingCommunicator.RegistTerminalInformation after the licence ID and its status, run in its
 ' order with the ID the check hands on: the machine's OS, .NET and suite versions, the brand name
 ' (UTL2WC020806/020807/020808) written to %APPDATA%\CASH RADAR for SaaS\conf\brand.config, and

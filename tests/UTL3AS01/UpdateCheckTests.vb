@@ -5,7 +5,7 @@ Imports System.Xml
 Imports UTL3AS01
 Imports Xunit
 
-' Job 3 of UTL3AS01, behind the licence check (shared/DESIGN.md "Licence policy"): the update check
+' UTL3AS01, behind the licence check (shared/DESIGN.md "Licence policy"): the update check
 ' of the program-maintenance modules (FlowControlModule.CheckUpdateModules against the stand-in's
 ' pgm_module rows) and the hand-over to UTL3PM03 or UTL3PM01 with the licence ID the check hands on.
 Public Class UpdateCheckTests

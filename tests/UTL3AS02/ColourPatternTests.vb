@@ -3,7 +3,7 @@ Imports System.IO
 Imports UTL3AS02
 Imports Xunit
 
-' Job 2 of UTL3AS02: the user's colour pattern from the XML that ConfigWriter reads, then
+' UTL3AS02: the user's colour pattern from the XML that ConfigWriter reads, then
 ' DisplayColor fills DisplaySettings.ColorIds from resources\display_color.csv.
 Public Class ColourPatternTests
 

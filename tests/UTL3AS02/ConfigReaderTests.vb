@@ -1,7 +1,7 @@
 Imports UTL3AS02
 Imports Xunit
 
-' Job 5 of UTL3AS02: the shared settings file renvofen.config beside the dlls.
+' UTL3AS02: the shared settings file renvofen.config beside the dlls.
 Public Class ConfigReaderTests
 
     <Fact>

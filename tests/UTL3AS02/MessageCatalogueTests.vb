@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports UTL3AS02
 Imports Xunit
 
-' Job 1 of UTL3AS02: a message by code from resources\message.csv, built by MessageUtils and shown
+' UTL3AS02: a message by code from resources\message.csv, built by MessageUtils and shown
 ' by MessageClass.
 Public Class MessageCatalogueTests
 

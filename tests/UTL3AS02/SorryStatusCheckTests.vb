@@ -6,7 +6,7 @@ Imports System.Xml
 Imports UTL3AS02
 Imports Xunit
 
-' Job 3 of UTL3AS02: the sorry (maintenance) check of the two data centres. The life-check pages
+' UTL3AS02: the sorry (maintenance) check of the two data centres. The life-check pages
 ' are served here on a free loopback port; renvofen.config's lifeCheckUrlPrimary/Secondary point
 ' at them during each test and are put back after it. tests/app.config: SorryCheckKeyword SORRY,
 ' LifeCheckKeyword CLOSE, SorryTimeout 1000 ms, SorryRetryCnt 2.

@@ -3,7 +3,7 @@ Imports System.Threading
 Imports UTL3AS02
 Imports Xunit
 
-' Job 4 of UTL3AS02: the start-up checks of the launcher and the recoverer, on the settings of
+' UTL3AS02: the start-up checks of the launcher and the recoverer, on the settings of
 ' tests/app.config (TargetProcess1 UTL3AS01, CmnAppDataDir and AppDataDir \RENVOFEN).
 Public Class StartUpCheckTests
 

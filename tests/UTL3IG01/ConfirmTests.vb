@@ -5,7 +5,7 @@ Imports UTL3AS02
 Imports UTL3IG01
 Imports Xunit
 
-' Jobs 2 and 3 of UTL3IG01: F7 and F8 on the Confirm screen that Readme's F8 opens.
+' UTL3IG01: F7 and F8 on the Confirm screen that Readme's F8 opens.
 Public Class ConfirmTests
     Implements IDisposable
 

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports UTL3IG01
 Imports Xunit
 
-' Job 4 of UTL3IG01: F1 opens the help topic that HelpParser gives (Mono's Help.ShowHelp shows
+' UTL3IG01: F1 opens the help topic that HelpParser gives (Mono's Help.ShowHelp shows
 ' nothing, so only a failure would be seen: the code's box), and Esc closes each screen; closing
 ' Confirm removes the work files it made; Confirm dismissed, Readme closes and the program ends.
 Public Class HelpAndEscTests

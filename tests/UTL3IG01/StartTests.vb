@@ -3,7 +3,7 @@ Imports System.Xml
 Imports UTL3IG01
 Imports Xunit
 
-' Job 1 of UTL3IG01: the start (sorry check, centre switch, splash) of the built exe under mono,
+' UTL3IG01: the start (sorry check, centre switch, splash) of the built exe under mono,
 ' then Readme with the IDs that UTL3IG010001 finds for the licence file's text.
 Public Class StartTests
     Implements IDisposable
