@@ -1,6 +1,5 @@
 Imports System.Data
 Imports System.Reflection
-Imports System.Text.RegularExpressions
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 
@@ -88,7 +87,7 @@ Public Class SuperWebServiceConnector
             statusTable.Columns.Add(New DataColumn("ErrMsg"))
 
             '直リンク発行対象アプリの場合、ユーザセッション情報はチェックを行わない
-            If Not isSsoPassApp(ConfigReader.getConfigStr("ssoPassAppId").ToString, active_kanriInfo.Item("active_appId").ToString) Then
+            If Array.IndexOf(ConfigReader.getConfigStr("ssoPassAppId").Split(","c), active_kanriInfo.Item("active_appId").ToString) = -1 Then
 
                 'ユーザセッション情報存在チェック
                 If String.IsNullOrEmpty(active_kanriInfo.Item("user_kanriUserId").ToString) Then
@@ -166,16 +165,6 @@ Public Class SuperWebServiceConnector
 
         Return returnSessionInfoObj
 
-    End Function
-
-    ''' <summary>
-    ''' 直リンク発行対象アプリか判定する
-    ''' </summary>
-    Private Shared Function isSsoPassApp(ByVal passAppIds As String, ByVal appId As String) As Boolean
-        If String.IsNullOrEmpty(appId) Then
-            Return False
-        End If
-        Return Regex.IsMatch(passAppIds, "(^|[^0-9A-Za-z_\-])" & Regex.Escape(appId) & "($|[^0-9A-Za-z_\-])")
     End Function
 
 
